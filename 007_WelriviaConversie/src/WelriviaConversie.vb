@@ -245,22 +245,22 @@ Public Class WelriviaConversie
 
                 If Asc(Char_Read) = 9 Then
 
-                    ' For Om_Vragen the collected text is cleared before it is assigned, so its
-                    ' value up to the tab is dropped.
+                    ' An Om_Vragen field is left out: its collected text is cleared and nothing
+                    ' is appended, so every other field stays where it stood.
                     If string_Container = "Om_Vragen" And Asc(Char_Read) = 9 Then
                         string_Container = ""
                         Node_Value = ""
                         Cd_Status = 1
-                    End If
+                    Else
+                        'An den Xml File anhaengen'
+                        If Node_Value <> "" Then
+                            xmlelem.InnerText = Node_Value
+                        End If
 
-                    'An den Xml File anhaengen'
-                    If Node_Value <> "" Then
-                        xmlelem.InnerText = Node_Value
+                        ' Fields attach to the current group, which is the root until a '>' group
+                        ' opens.
+                        lastepxml.AppendChild(xmlelem)
                     End If
-
-                    ' Fields attach to the current group, which is the root until a '>' group
-                    ' opens.
-                    lastepxml.AppendChild(xmlelem)
                     Node_Value = ""
 
                     'Setzen der Status Variable'

@@ -58,4 +58,33 @@ Public Class ConversionTests
         Assert.Equal(expected.Replace("|", vbTab).Replace("~", ChrW(0)), IO.File.ReadAllText(target))
     End Sub
 
+    <Fact>
+    Public Sub HbxToXml_LeavesOutOmVragenInsideAGroup()
+        Dim source = WriteHbx("vragen.hbx", "~>>Aanvraag|Cd_Soort=1|~>>Adres|Om_Vragen=regel een|Postcode=1234 AB|~<<|Om_Vragen=x|Om_Naam=Jansen|~<<|")
+        Dim target = Path.Combine(Dir, "vragen.xml")
+
+        Assert.Equal(0, RunConverter("source=" & source, "destination=" & target))
+
+        Dim doc As New Xml.XmlDocument
+        doc.Load(target)
+        Assert.Null(doc.SelectSingleNode("//Om_Vragen"))
+        Assert.Equal("1", doc.SelectSingleNode("/Aanvraag/Cd_Soort").InnerText)
+        Assert.Equal(1, doc.SelectSingleNode("/Aanvraag/Adres").ChildNodes.Count)
+        Assert.Equal("1234 AB", doc.SelectSingleNode("/Aanvraag/Adres/Postcode").InnerText)
+        Assert.Equal("Jansen", doc.SelectSingleNode("/Aanvraag/Om_Naam").InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub HbxToXml_LeavesOutOmVragenAsFirstField()
+        Dim source = WriteHbx("eerste.hbx", "~>>Aanvraag|Om_Vragen=x|Cd_Soort=1|~<<|")
+        Dim target = Path.Combine(Dir, "eerste.xml")
+
+        Assert.Equal(0, RunConverter("source=" & source, "destination=" & target))
+
+        Dim doc As New Xml.XmlDocument
+        doc.Load(target)
+        Assert.Equal(1, doc.DocumentElement.ChildNodes.Count)
+        Assert.Equal("1", doc.SelectSingleNode("/Aanvraag/Cd_Soort").InnerText)
+    End Sub
+
 End Class
