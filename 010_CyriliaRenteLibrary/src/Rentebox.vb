@@ -367,7 +367,7 @@ Public Class Rentebox
                 lbSoortOK = False
 
                 ' In both branches only rows with a Srt_Cd_Rentesoort above 0 can be listed.
-                If cd_Modules = "" Then
+                If Not cd_Modules = "" Then
                     If IncludeRentevariant(cd_Modules, cd_Mij, cd_Arrangement, cd_Hypvorm, cd_Rentevorm, !Srt_Cd_Rente) Then
                         lbSoortOK = (!Srt_Cd_Rentesoort > 0)
                     End If
@@ -725,8 +725,8 @@ Public Class Rentebox
 
         lXMLelement = lXMLdoc.CreateElement("rentevastperiodes")
 
-        ' Slot 0 is a placeholder that is never filled; the output loop below starts at 1 for that
-        ' reason.
+        ' Slot 0 is a placeholder that is never filled; the search and the output loop below start at
+        ' 1 for that reason.
         Dim laRenteVast(0) As RentevariantStructure
         Dim int As Short
 
@@ -752,7 +752,7 @@ Public Class Rentebox
                     ' Linear search for the agreement. When the loop ends without Exit For, int is
                     ' one past the last index, and the test below uses that to detect a new
                     ' agreement.
-                    For int = 0 To laRenteVast.Length - 1
+                    For int = 1 To laRenteVast.Length - 1
                         If laRenteVast(int).Cd_Renteafspraak = lOleReader.Item("Srt_Cd_Rentesoort") Then Exit For
                     Next
 
@@ -1175,10 +1175,11 @@ Public Class Rentebox
 
         ' Zoek de code van de maatschappij bij de rentesoort
         Dim lsSQL As String
-        ' Takes the first row found for this rate type; an empty string means no row.
-        lsSQL = "SELECT [Srt_Cd_RenteMij] FROM Rentesoorten_" & cd_Mij & " WHERE [Srt_Cd_Rente] = " & cd_RenteboxSoort
+        ' Takes the first row found for this rate type and agreement; an empty string means no row.
+        lsSQL = "SELECT [Srt_Cd_RenteMij] FROM Rentesoorten_" & cd_Mij & " WHERE [Srt_Cd_Rente] = " & cd_RenteboxSoort & " AND [Srt_Cd_Rentesoort] = ?"
 
         Dim lOleCmd As New OleDb.OleDbCommand(lsSQL, _RenteboxConnection)
+        lOleCmd.Parameters.AddWithValue("@Srt_Cd_Rentesoort", cd_RenteAfspraak)
         Dim lOleReader As OleDb.OleDbDataReader = lOleCmd.ExecuteReader
 
         ' Kijk of de query wat heeft opgeleverd
@@ -1348,7 +1349,7 @@ Public Class Rentebox
         If Not cd_Bouwtype = -32767 Then lsSQL = lsSQL & " AND " & IIf(cd_Bouwtype <> 0, "(Ren_Cd_Bouwtype = " & cd_Bouwtype & " OR Ren_Cd_Bouwtype = 0)", "Ren_Cd_Bouwtype = 0")
 
         ' Rentevormen
-        If Cd_Rentevorm > 0 Then lsSQL = lsSQL & " AND Ren_Cd_Soort = " & Cd_Rentevorm
+        If Cd_Rentevorm > 0 Then lsSQL = lsSQL & " AND Ren_Cd_Rentevorm = " & Cd_Rentevorm
 
         Dim lOleCmd As OleDb.OleDbCommand
         Dim lOleReader As OleDb.OleDbDataReader
@@ -1910,6 +1911,8 @@ Public Class Rentebox
                         End If
                     End If
 
+                    ' The market-value conditions start with AND, also when nothing precedes them.
+                    If lsWhere.StartsWith("AND ") Then lsWhere = lsWhere.Substring(4)
                     If Not lsWhere = "" Then lsWhere = "WHERE " & lsWhere
 
                     ' Zet een query op die gegevens voor de lijst gaan ophalen
