@@ -30,6 +30,7 @@ Public Class Encryption
             Next i
             EncryptedData = System.Text.Encoding.Unicode.GetString(DataArray)
         Catch ex
+            HandleError(ex)
             EncryptedData = ""
         End Try
         Return EncryptedData
@@ -48,6 +49,7 @@ Public Class Encryption
             Data = System.IO.File.ReadAllText(Om_LicFile)
             Return Encrypt(Data)
         Catch ex
+            HandleError(ex)
             Return ""
         End Try
     End Function

@@ -54,7 +54,7 @@ Friend Class frmError
 
         ' The name changes only once per second, and Output mode truncates, so a second log in the
         ' same second replaces the first.
-        sFileName = strPath & "\Error" & Format(Now, "yyyyMMdd_hhmmss") & ".log"
+        sFileName = strPath & "\Error" & Format(Now, "yyyyMMdd_HHmmss") & ".log"
         iFilenummer = FreeFile()
 
         FileOpen(iFilenummer, sFileName, OpenMode.Output)
