@@ -63,7 +63,7 @@ namespace DynamicsLibrary
                     var partnerLink = resultPartnerLink.Value.FirstOrDefault();
                     if (partnerLink != null)
                     {
-                        var filterPartner = GetFilter.Execute(partnerLink._tpo_partner1id_value);
+                        var filterPartner = GetFilter.Execute(partnerLink._tpo_partner1id_value == contact.Contactid ? partnerLink._tpo_partner2id_value : partnerLink._tpo_partner1id_value);
                         var resultPartner = Queries.GetContacts.Execute(_token, select, filterPartner);
                         item.Partner = resultPartner.Value.FirstOrDefault();
                     }
@@ -96,7 +96,7 @@ namespace DynamicsLibrary
                     var partnerLink = resultPartnerLink.Value.FirstOrDefault();
                     if (partnerLink != null)
                     {
-                        var filterPartner = GetFilter.Execute(partnerLink._tpo_partner1id_value);
+                        var filterPartner = GetFilter.Execute(partnerLink._tpo_partner1id_value == contact.Contactid ? partnerLink._tpo_partner2id_value : partnerLink._tpo_partner1id_value);
                         var result = Queries.GetContactDetails.Execute(_token, filterPartner);
                         output.Partner = result.Value.FirstOrDefault();
                     }

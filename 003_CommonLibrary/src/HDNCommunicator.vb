@@ -84,8 +84,8 @@ Public Class HDNCommunicator
 			Return False
 		End If
 
-		If WeslyHDNIsCertActive(errorObject) Then
-			If errorObject.Number <> 0 Then
+		If Not WeslyHDNIsCertActive(errorObject) Then
+			If errorObject.Number < 0 Then
 				errorObject.Number = &H80040005
 				errorObject.Description = "Certificaat niet actief"
 				Return False
@@ -403,9 +403,9 @@ Public Class HDNCommunicator
 					wmiWin32Service = wmiSWbemObjectSet.Get("Win32_Service.Name='CSE Scheduler'")
 					If Not IsNothing(wmiWin32Service) Then
 						Select Case servicestate
-							Case IHDNCommunicator.ServiceStatus.ServiceAanzetten
+							Case IHDNCommunicator.ServiceStatus.ServiceStart
 								wmiWin32Service.StartService()
-							Case IHDNCommunicator.ServiceStatus.ServiceUitzetten
+							Case IHDNCommunicator.ServiceStatus.ServiceStop
 								wmiWin32Service.StopService()
 						End Select
 					End If
@@ -471,7 +471,7 @@ Public Class HDNCommunicator
 	End Function
 
 	Private Declare Function hdnSend Lib "weslycln.dll" Alias "hdnSend" (ByVal lpszFilename As String) As Int32
-	Private Declare Function hdnReceiveFrom Lib "weslycln.dll" Alias "hdnReceiveFrom" (ByVal lFromNode As Int32, ByVal lpszFilename As String, ByVal plMsgsToRecv As Int32) As Int32
+	Private Declare Function hdnReceiveFrom Lib "weslycln.dll" Alias "hdnReceiveFrom" (ByVal lFromNode As Int32, ByVal lpszFilename As String, ByRef plMsgsToRecv As Int32) As Int32
 	Private Declare Function hdnValidate Lib "weslycln.dll" Alias "hdnValidate" (ByVal lpszFilename As String) As Int32
 	''' <summary>
 	''' The DLL fills the buffer string, and lBuffersize is passed by reference.

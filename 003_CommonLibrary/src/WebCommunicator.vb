@@ -110,7 +110,7 @@ Imports System.Xml
             End If
 
             ' A Nothing request makes GetBytes throw, which Send then reports as a failure.
-            Data = System.Text.Encoding.UTF8.GetBytes(_RequestXML)
+            Data = System.Text.Encoding.GetEncoding(_Charset).GetBytes(_RequestXML)
             With myHttp
                 ' In milliseconds, so 15 seconds each for getting the request stream and the
                 ' response.
@@ -118,7 +118,7 @@ Imports System.Xml
                 .Method = "POST"
                 .ContentType = "text/xml; charset=" & _Charset
                 ' Must be the byte count, not the string length; "é" is one character but two
-                ' UTF-8 bytes.
+                ' bytes in UTF-8.
                 .ContentLength = Data.Length()
                 myStream = .GetRequestStream
                 myStream.Write(Data, 0, Data.Length)

@@ -11,9 +11,11 @@ Public Class ConversionTests
     ' Starts WelriviaConversie.exe with its switches, as a user does, and waits for it to end.
     Private Function RunConverter(ParamArray args As String()) As Integer
         Dim exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WelriviaConversie.exe")
-        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False}
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardError = True}
         Using p = Process.Start(info)
+            Dim errors = p.StandardError.ReadToEnd()
             Assert.True(p.WaitForExit(60000), "converter did not end")
+            Assert.True(p.ExitCode = 0, errors)
             Return p.ExitCode
         End Using
     End Function

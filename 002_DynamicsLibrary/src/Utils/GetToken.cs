@@ -1,4 +1,5 @@
 using System.Collections.Specialized;
+using System.Configuration;
 using System.Web;
 using DynamicsLibrary.Models;
 using RestSharp;
@@ -16,11 +17,12 @@ namespace DynamicsLibrary.Utils
 
             NameValueCollection query = GetOAuthQuery(resource, username, password, client_id, grant_type, client_secret);
 
-            var client = new RestClient($"https://login.microsoftonline.com/{tenant}/oauth2/token");
+            var client = new RestClient(ConfigurationManager.AppSettings["DynamicsTokenUrl"] ?? $"https://login.microsoftonline.com/{tenant}/oauth2/token");
 
             var request = GetOAuthRequest(query);
 
             var response = client.Execute(request);
+            if (!response.IsSuccessful) throw new System.Exception(response.ErrorMessage ?? response.Content);
 
             var reponse = response.Content;
 
