@@ -553,4 +553,68 @@ Namespace AllaDex
         End Property
     End Class
     
+    ' One completion delegate per operation of the AllaDex proxy, each taking its args class above.
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub AuthorizeCompletedEventHandler(ByVal sender As Object, ByVal e As AuthorizeCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub GenerateKeySetCompletedEventHandler(ByVal sender As Object, ByVal e As GenerateKeySetCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub IsAuthorizedCompletedEventHandler(ByVal sender As Object, ByVal e As IsAuthorizedCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub UploadFileCompletedEventHandler(ByVal sender As Object, ByVal e As UploadFileCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub DownloadFileCompletedEventHandler(ByVal sender As Object, ByVal e As DownloadFileCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub ListDownloadsCompletedEventHandler(ByVal sender As Object, ByVal e As ListDownloadsCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub EditFileNameCompletedEventHandler(ByVal sender As Object, ByVal e As EditFileNameCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub RemoveFileCompletedEventHandler(ByVal sender As Object, ByVal e As RemoveFileCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub MoveFileCompletedEventHandler(ByVal sender As Object, ByVal e As MoveFileCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub GetFilePropertyCompletedEventHandler(ByVal sender As Object, ByVal e As GetFilePropertyCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub CreateDirectoryCompletedEventHandler(ByVal sender As Object, ByVal e As CreateDirectoryCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub EditDirectoryNameCompletedEventHandler(ByVal sender As Object, ByVal e As EditDirectoryNameCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub RemoveDirectoryCompletedEventHandler(ByVal sender As Object, ByVal e As RemoveDirectoryCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub MoveDirectoryCompletedEventHandler(ByVal sender As Object, ByVal e As MoveDirectoryCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub GetDirectoryPropertyCompletedEventHandler(ByVal sender As Object, ByVal e As GetDirectoryPropertyCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub AddFileToZipCompletedEventHandler(ByVal sender As Object, ByVal e As AddFileToZipCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub AddFilesToZipCompletedEventHandler(ByVal sender As Object, ByVal e As AddFilesToZipCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub RemoveFileFromZipCompletedEventHandler(ByVal sender As Object, ByVal e As RemoveFileFromZipCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub UnpackZipCompletedEventHandler(ByVal sender As Object, ByVal e As UnpackZipCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub EncryptFileWithAESCompletedEventHandler(ByVal sender As Object, ByVal e As EncryptFileWithAESCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub DecryptFileWithAESCompletedEventHandler(ByVal sender As Object, ByVal e As DecryptFileWithAESCompletedEventArgs)
+    
 End Namespace

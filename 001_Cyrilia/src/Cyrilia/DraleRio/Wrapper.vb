@@ -245,6 +245,7 @@ Public Class Wrapper : Implements IWrapper
             ProcessResult(result, Succes, om_ResultaatXml, om_Errors)
             ' Content carries the key set as escaped text, and turning &lt; and &gt; back gives
             ' markup usable as om_KeySet. Other entities such as &amp; stay escaped.
+            If Not Succes Then Return False
             om_ResultaatXml = om_ResultaatXml.Replace("&lt;", "<")
             om_ResultaatXml = om_ResultaatXml.Replace("&gt;", ">")
 
@@ -266,6 +267,8 @@ Public Class Wrapper : Implements IWrapper
             Dim result As String = ws.Authorize("Briralia", om_Klantcode)
 
             ProcessResult(result, Succes, om_ResultaatXml, om_Errors)
+            ' DownloadDocument takes the bare base64 session key, not the Content element.
+            If Succes Then om_ResultaatXml = (New XmlDocument With {.InnerXml = om_ResultaatXml}).DocumentElement.InnerText
 
             Return Succes
 
