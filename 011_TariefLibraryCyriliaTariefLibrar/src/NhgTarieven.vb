@@ -393,7 +393,7 @@ Imports System.Runtime.InteropServices
                 Dim x As Int16 = UBound(bd_FinLast(r).Bd_Inkomen)
                 ' This finds the highest income bracket whose lower bound is at or below the
                 ' income.
-                Do While x >= LBound(bd_FinLast(r).Bd_Inkomen) And pc_Resultaat = 0
+                Do While x > LBound(bd_FinLast(r).Bd_Inkomen) And pc_Resultaat = 0
                     If bd_Inkomen >= bd_FinLast(r).Bd_Inkomen(x) Then
                         pc_Resultaat = bd_FinLast(r).Pc_FinLast(x)
                     Else
@@ -403,7 +403,7 @@ Imports System.Runtime.InteropServices
                 ' If the income is below every bracket of the matching rate row, r is forced past
                 ' the lower bound. Lower-rate rows are then not tried, and the result stays 0
                 ' before the floor below is applied.
-                If x < LBound(bd_FinLast(r).Bd_Inkomen) Then r = LBound(bd_FinLast) - 1
+                If x = LBound(bd_FinLast(r).Bd_Inkomen) Then r = LBound(bd_FinLast) - 1
             Else
                 r = r - 1
             End If

@@ -842,7 +842,7 @@ Partial Public Class Tarieven
                 ' the first GHF query did not produce.
                 If I1 = 0 Then
                     ' Arrangement is nog niet bekend. Maak een nieuwe iteratie aan
-                    I1 = _Arrangementen.Length + 1
+                    I1 = _Arrangementen.Length
                     ReDim Preserve _Arrangementen(I1)
                     _Arrangementen(I1).Cd_Mij = CStr(SqlRd("Cd_Mij"))
                     _Arrangementen(I1).Cd_Arrangement = CShort(SqlRd("Cd_Arrangement"))
@@ -854,7 +854,7 @@ Partial Public Class Tarieven
                 If _Arrangementen(I1).BeperkingInkomen Is Nothing Then
                     I2 = 1
                 Else
-                    I2 = _Arrangementen(I1).BeperkingInkomen.Length + 1
+                    I2 = _Arrangementen(I1).BeperkingInkomen.Length
                 End If
                 ReDim Preserve _Arrangementen(I1).BeperkingInkomen(I2)
                 With _Arrangementen(I1).BeperkingInkomen(I2)
@@ -887,7 +887,7 @@ Partial Public Class Tarieven
 
                 If I1 = 0 Then
                     ' Arrangement is nog niet bekend. Maak een nieuwe iteratie aan
-                    I1 = _Arrangementen.Length + 1
+                    I1 = _Arrangementen.Length
                     ReDim Preserve _Arrangementen(I1)
                     _Arrangementen(I1).Cd_Mij = CStr(SqlRd("Cd_Mij"))
                     _Arrangementen(I1).Cd_Arrangement = CShort(SqlRd("Cd_Arrangement"))
@@ -947,7 +947,7 @@ Partial Public Class Tarieven
 
                 If I1 = 0 Then
                     ' Arrangement is nog niet bekend. Maak een nieuwe iteratie aan
-                    I1 = _Arrangementen.Length + 1
+                    I1 = _Arrangementen.Length
                     ReDim Preserve _Arrangementen(I1)
                     _Arrangementen(I1).Cd_Mij = CStr(SqlRd("Cd_Mij"))
                     _Arrangementen(I1).Cd_Arrangement = CShort(SqlRd("Cd_Arrangement"))
@@ -1021,9 +1021,9 @@ Partial Public Class Tarieven
                     KrdMij = GetKredietNorm(CStr(SqlRd("Cd_Mij")))
                 End If
 
-                ' Rows for a company without a Kredietnorm are skipped. KrdMij then stays Nothing,
-                ' so the lookup is repeated for the next row.
-                If Not KrdMij Is Nothing Then
+                ' Rows for a company without a Kredietnorm of its own are skipped. KrdMij then holds
+                ' the "XX" norm or Nothing, so the lookup is repeated for the next row.
+                If Not KrdMij Is Nothing AndAlso KrdMij.Cd_Mij = CStr(SqlRd("Cd_Mij")) Then
                     Call KrdMij.Add_Kredietgrens(CInt(SqlRd("Cd_Product")), CDbl(SqlRd("Bd_Minimum")), CDbl(SqlRd("Bd_Maximum")))
                 End If
             Loop

@@ -18,7 +18,7 @@ Partial Public Class Tarieven
 
         ' Only a failed lookup creates an entry, and the returned index points at the new entry.
         If ind = 0 And CreateIfNotPresent = True Then ' nieuwe aanmaken
-            ind = _Arrangementen.Length + 1
+            ind = _Arrangementen.Length
             ReDim Preserve _Arrangementen(ind)
             _Arrangementen(ind).Cd_Mij = Cd_Mij
             _Arrangementen(ind).Cd_Arrangement = Cd_Arrangement

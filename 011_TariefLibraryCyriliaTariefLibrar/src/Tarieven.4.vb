@@ -4,7 +4,7 @@ Partial Public Class Tarieven
 
 
 #Region "ZEER ALGEMENE FUNCTIES"
-    ReadOnly Property Bd_ForDotatie(ByVal bd_Winst As Double) As Double
+    ReadOnly Property Bd_ForDotatie(ByVal bd_Winst As Double) As Double Implements ITarieven.Bd_ForDotatie
         Get
             ' The allocation is the percentage of profit, capped at _Bd_ForDotatieMax. For
             ' example, 50000 at 10 percent is 5000 before the cap. A loss gives a negative amount,
@@ -18,7 +18,7 @@ Partial Public Class Tarieven
     ''' Element 0 applies below the income limit and element 1 at or above it. The result is 0 for
     ''' anyone not flagged as 65.
     ''' </summary>
-    ReadOnly Property Bd_OuderenAftrek(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double
+    ReadOnly Property Bd_OuderenAftrek(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double Implements ITarieven.Bd_OuderenAftrek
         Get
             If in_65Jaar Then
                 If bd_Inkomen < _Bd_OuderenAftrek_Loongrens Then
@@ -39,7 +39,7 @@ Partial Public Class Tarieven
     ''' must be sorted ascending by Bd_VanAf. An amount of zero or less, or one below the lowest
     ''' bracket, returns 0.
     ''' </summary>
-    ReadOnly Property Bd_Hypotheekakte(ByVal bd_Hypotheek As Double, ByVal in_MetTransportakte As Boolean) As Double
+    ReadOnly Property Bd_Hypotheekakte(ByVal bd_Hypotheek As Double, ByVal in_MetTransportakte As Boolean) As Double Implements ITarieven.Bd_Hypotheekakte
         Get
 
             Dim index As Integer
@@ -95,7 +95,7 @@ Partial Public Class Tarieven
     ''' <summary>
     ''' cd_Tariefgroep is 1-based. Codes outside the table return 0.
     ''' </summary>
-    ReadOnly Property Bd_Tariefgroep(ByVal cd_Tariefgroep As Integer, ByVal bd_Inkomen As Double) As Double
+    ReadOnly Property Bd_Tariefgroep(ByVal cd_Tariefgroep As Integer, ByVal bd_Inkomen As Double) As Double Implements ITarieven.Bd_Tariefgroep
         Get
             cd_Tariefgroep -= 1
 
@@ -116,7 +116,7 @@ Partial Public Class Tarieven
     ''' value equal to a bracket start falls into the bracket below. Zero or anything below the
     ''' lowest bracket returns 0.
     ''' </summary>
-    ReadOnly Property Bd_Huurwaarde(ByVal bd_WOZ As Double) As Double
+    ReadOnly Property Bd_Huurwaarde(ByVal bd_WOZ As Double) As Double Implements ITarieven.Bd_Huurwaarde
         Get
             Dim index As Integer
             Dim LCase As Boolean
@@ -144,7 +144,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_MeewerkAftrek(ByVal an_Uren As Integer, ByVal bd_Winst As Double) As Double
+    ReadOnly Property Bd_MeewerkAftrek(ByVal an_Uren As Integer, ByVal bd_Winst As Double) As Double Implements ITarieven.Bd_MeewerkAftrek
         Get
 
             Dim index As Integer
@@ -158,7 +158,7 @@ Partial Public Class Tarieven
                 If an_Uren >= _MeewerkAftrek(index).An_Uren Then
                     pc_Aftrek = _MeewerkAftrek(index).Pc_Aftrek
                 Else
-                    index = -1
+                    index -= 1
 
                 End If
             Loop
@@ -172,7 +172,7 @@ Partial Public Class Tarieven
     ''' stands. Otherwise the sum is derived from the yearly ground rent (canon) and the remaining
     ''' term, and is never more than 17 times the canon.
     ''' </summary>
-    Function GetBd_OverdrachtErfpacht(ByVal bd_Afkoopsom As Double, ByVal bd_Canon As Double, ByVal Dt_Eind As Date, ByVal pc_Overdrachtsbelasting As Single) As Double
+    Function GetBd_OverdrachtErfpacht(ByVal bd_Afkoopsom As Double, ByVal bd_Canon As Double, ByVal Dt_Eind As Date, ByVal pc_Overdrachtsbelasting As Single) As Double Implements ITarieven.GetBd_OverdrachtErfpacht
 
         'Omdat uit het bestand alleen een datum is mee te geven vanaf 1900 wordt bekeken wat het verschil is tussen jaar van eind en nu.
         Dim in_Jaren As Integer
@@ -224,91 +224,91 @@ Partial Public Class Tarieven
     End Function
 #End Region
 
-    ReadOnly Property Bd_HoogPremie_Beton() As Double
+    ReadOnly Property Bd_HoogPremie_Beton() As Double Implements ITarieven.Bd_HoogPremie_Beton
         Get
             Return _Bd_HoogPremie_Beton
         End Get
     End Property
 
-    ReadOnly Property Bd_HoogPremie_Hout() As Double
+    ReadOnly Property Bd_HoogPremie_Hout() As Double Implements ITarieven.Bd_HoogPremie_Hout
         Get
             Return _Bd_HoogPremie_Hout
         End Get
     End Property
 
-    ReadOnly Property Bd_HoogPremie_Nieuwbouw() As Double
+    ReadOnly Property Bd_HoogPremie_Nieuwbouw() As Double Implements ITarieven.Bd_HoogPremie_Nieuwbouw
         Get
             Return _Bd_HoogPremie_Nieuwbouw
         End Get
     End Property
 
-    ReadOnly Property Bd_JRU_Franchise() As Double
+    ReadOnly Property Bd_JRU_Franchise() As Double Implements ITarieven.Bd_JRU_Franchise
         Get
             Return _Bd_JRU_Franchise
         End Get
     End Property
 
-    ReadOnly Property Bd_JRU_MaxPremiegrondslag() As Double
+    ReadOnly Property Bd_JRU_MaxPremiegrondslag() As Double Implements ITarieven.Bd_JRU_MaxPremiegrondslag
         Get
             Return _Bd_JRU_MaxPremiegrondslag
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget1215() As Double
+    ReadOnly Property Bd_KindBudget1215() As Double Implements ITarieven.Bd_KindBudget1215
         Get
             Return _Bd_KindBudget1215
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget1617() As Double
+    ReadOnly Property Bd_KindBudget1617() As Double Implements ITarieven.Bd_KindBudget1617
         Get
             Return _Bd_KindBudget1617
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget1Kind() As Double
+    ReadOnly Property Bd_KindBudget1Kind() As Double Implements ITarieven.Bd_KindBudget1Kind
         Get
             Return _Bd_KindBudget1Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget2Kind() As Double
+    ReadOnly Property Bd_KindBudget2Kind() As Double Implements ITarieven.Bd_KindBudget2Kind
         Get
             Return _Bd_KindBudget2Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget3Kind() As Double
+    ReadOnly Property Bd_KindBudget3Kind() As Double Implements ITarieven.Bd_KindBudget3Kind
         Get
             Return _Bd_KindBudget3Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget4Kind() As Double
+    ReadOnly Property Bd_KindBudget4Kind() As Double Implements ITarieven.Bd_KindBudget4Kind
         Get
             Return _Bd_KindBudget4Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget5Kind() As Double
+    ReadOnly Property Bd_KindBudget5Kind() As Double Implements ITarieven.Bd_KindBudget5Kind
         Get
             Return _Bd_KindBudget5Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudget6Kind() As Double
+    ReadOnly Property Bd_KindBudget6Kind() As Double Implements ITarieven.Bd_KindBudget6Kind
         Get
             Return _Bd_KindBudget6Kind
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudgetGrens() As Double
+    ReadOnly Property Bd_KindBudgetGrens() As Double Implements ITarieven.Bd_KindBudgetGrens
         Get
             Return _Bd_KindBudgetGrens
         End Get
     End Property
 
-    ReadOnly Property Bd_KindBudgetOuderkop() As Double
+    ReadOnly Property Bd_KindBudgetOuderkop() As Double Implements ITarieven.Bd_KindBudgetOuderkop
         Get
             Return _Bd_KindBudgetOuderkop
         End Get
@@ -318,7 +318,7 @@ Partial Public Class Tarieven
     ''' Returns 0 at age 18 or over, or when no row has the given number of children. Age bands are
     ''' below 6, below 12 and below 18.
     ''' </summary>
-    ReadOnly Property Bd_Kinderbijslag(ByVal Dt_Geboorte As Date, ByVal Dt_Bereken As Date, ByVal an_Kinderen As Integer) As Double
+    ReadOnly Property Bd_Kinderbijslag(ByVal Dt_Geboorte As Date, ByVal Dt_Bereken As Date, ByVal an_Kinderen As Integer) As Double Implements ITarieven.Bd_Kinderbijslag
         Get
             Dim an_Leeftijd As Long = GetLeeftijdInJaren(Dt_Geboorte, Dt_Bereken)
             Dim index As Short
@@ -339,319 +339,319 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_KinderKorting() As Double
+    ReadOnly Property Bd_KinderKorting() As Double Implements ITarieven.Bd_KinderKorting
         Get
             Return _Bd_KinderKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_KinderKortingNa65() As Double
+    ReadOnly Property Bd_KinderKortingNa65() As Double Implements ITarieven.Bd_KinderKortingNa65
         Get
             Return _Bd_KinderKortingNa65
         End Get
     End Property
 
-    ReadOnly Property Bd_KinderToeslag() As Double
+    ReadOnly Property Bd_KinderToeslag() As Double Implements ITarieven.Bd_KinderToeslag
         Get
             Return _Bd_KinderToeslag
         End Get
     End Property
 
-    ReadOnly Property Bd_KinderToeslag_Box1() As Single
+    ReadOnly Property Bd_KinderToeslag_Box1() As Single Implements ITarieven.Bd_KinderToeslag_Box1
         Get
             Return CSng(_Bd_KinderToeslag_Box1)
         End Get
     End Property
 
-    ReadOnly Property Bd_KoopsubsidieMaxHypotheek() As Double
+    ReadOnly Property Bd_KoopsubsidieMaxHypotheek() As Double Implements ITarieven.Bd_KoopsubsidieMaxHypotheek
         Get
             Return _Bd_KoopsubsidieMaxHypotheek
         End Get
     End Property
 
-    ReadOnly Property Bd_KoopsubsidieMaxKoopsom() As Double
+    ReadOnly Property Bd_KoopsubsidieMaxKoopsom() As Double Implements ITarieven.Bd_KoopsubsidieMaxKoopsom
         Get
             Return _Bd_KoopsubsidieMaxKoopsom
         End Get
     End Property
 
-    ReadOnly Property Bd_KoopsubsidieMaxVermogen() As Double
+    ReadOnly Property Bd_KoopsubsidieMaxVermogen() As Double Implements ITarieven.Bd_KoopsubsidieMaxVermogen
         Get
             Return _Bd_KoopsubsidieMaxVermogen
         End Get
     End Property
 
-    ReadOnly Property Bd_Kosten_ExtraRuimte_Hoog() As Double
+    ReadOnly Property Bd_Kosten_ExtraRuimte_Hoog() As Double Implements ITarieven.Bd_Kosten_ExtraRuimte_Hoog
         Get
             Return _Bd_Kosten_ExtraRuimte_Hoog
         End Get
     End Property
 
-    ReadOnly Property Bd_Kosten_ExtraRuimte_Laag() As Double
+    ReadOnly Property Bd_Kosten_ExtraRuimte_Laag() As Double Implements ITarieven.Bd_Kosten_ExtraRuimte_Laag
         Get
             Return _Bd_Kosten_ExtraRuimte_Laag
         End Get
     End Property
 
-    ReadOnly Property Bd_Kosten_Fortuin() As Double
+    ReadOnly Property Bd_Kosten_Fortuin() As Double Implements ITarieven.Bd_Kosten_Fortuin
         Get
             Return _Bd_Kosten_Fortuin
         End Get
     End Property
 
-    ReadOnly Property Bd_Kosten_Fortuin_Personeel() As Double
+    ReadOnly Property Bd_Kosten_Fortuin_Personeel() As Double Implements ITarieven.Bd_Kosten_Fortuin_Personeel
         Get
             Return _Bd_Kosten_Fortuin_Personeel
         End Get
     End Property
 
-    ReadOnly Property Bd_Kosten_Overbrugging() As Double
+    ReadOnly Property Bd_Kosten_Overbrugging() As Double Implements ITarieven.Bd_Kosten_Overbrugging
         Get
             Return _Bd_Kosten_Overbrugging
         End Get
     End Property
 
-    ReadOnly Property Bd_LaagInkomenKinderKorting() As Double
+    ReadOnly Property Bd_LaagInkomenKinderKorting() As Double Implements ITarieven.Bd_LaagInkomenKinderKorting
         Get
             Return _Bd_LaagInkomenKinderKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_LaagPremie_Beton() As Double
+    ReadOnly Property Bd_LaagPremie_Beton() As Double Implements ITarieven.Bd_LaagPremie_Beton
         Get
             Return _Bd_LaagPremie_Beton
         End Get
     End Property
 
-    ReadOnly Property Bd_LaagPremie_Hout() As Double
+    ReadOnly Property Bd_LaagPremie_Hout() As Double Implements ITarieven.Bd_LaagPremie_Hout
         Get
             Return _Bd_LaagPremie_Hout
         End Get
     End Property
 
-    ReadOnly Property Bd_LaagPremie_Nieuwbouw() As Double
+    ReadOnly Property Bd_LaagPremie_Nieuwbouw() As Double Implements ITarieven.Bd_LaagPremie_Nieuwbouw
         Get
             Return _Bd_LaagPremie_Nieuwbouw
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_Artsenkeuring() As Double
+    ReadOnly Property Bd_Max_Artsenkeuring() As Double Implements ITarieven.Bd_Max_Artsenkeuring
         Get
             Return _Bd_Max_Artsenkeuring
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_EigenRisico() As Double
+    ReadOnly Property Bd_Max_EigenRisico() As Double Implements ITarieven.Bd_Max_EigenRisico
         Get
             Return _Bd_Max_EigenRisico
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_HLV_Maand() As Double
+    ReadOnly Property Bd_Max_HLV_Maand() As Double Implements ITarieven.Bd_Max_HLV_Maand
         Get
             Return _Bd_Max_HLV_Maand
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_Internistenkeuring() As Double
+    ReadOnly Property Bd_Max_Internistenkeuring() As Double Implements ITarieven.Bd_Max_Internistenkeuring
         Get
             Return _Bd_Max_Internistenkeuring
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_MeeFinancieren_HLV() As Double
+    ReadOnly Property Bd_Max_MeeFinancieren_HLV() As Double Implements ITarieven.Bd_Max_MeeFinancieren_HLV
         Get
             Return _Bd_Max_MeeFinancieren_HLV
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_Poliskosten() As Double
+    ReadOnly Property Bd_Max_Poliskosten() As Double Implements ITarieven.Bd_Max_Poliskosten
         Get
             Return _Bd_Max_Poliskosten
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_Premie_GemengdeVerzekering() As Double
+    ReadOnly Property Bd_Max_Premie_GemengdeVerzekering() As Double Implements ITarieven.Bd_Max_Premie_GemengdeVerzekering
         Get
             Return _Bd_Max_Premie_GemengdeVerzekering
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_Provisie() As Double
+    ReadOnly Property Bd_Max_Provisie() As Double Implements ITarieven.Bd_Max_Provisie
         Get
             Return _Bd_Max_Provisie
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_VoorlopigeDekking() As Double
+    ReadOnly Property Bd_Max_VoorlopigeDekking() As Double Implements ITarieven.Bd_Max_VoorlopigeDekking
         Get
             Return _Bd_Max_VoorlopigeDekking
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_VoorlopigeUitkering() As Double
+    ReadOnly Property Bd_Max_VoorlopigeUitkering() As Double Implements ITarieven.Bd_Max_VoorlopigeUitkering
         Get
             Return _Bd_Max_VoorlopigeUitkering
         End Get
     End Property
 
-    ReadOnly Property Bd_Max_VoorlopigOverlijdensRisico() As Double
+    ReadOnly Property Bd_Max_VoorlopigOverlijdensRisico() As Double Implements ITarieven.Bd_Max_VoorlopigOverlijdensRisico
         Get
             Return _Bd_Max_VoorlopigOverlijdensRisico
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxAftrek_Consumtief() As Double
+    ReadOnly Property Bd_MaxAftrek_Consumtief() As Double Implements ITarieven.Bd_MaxAftrek_Consumtief
         Get
             Return _Bd_MaxAftrek_Consumtief
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxAftrek_Lijfrente() As Double
+    ReadOnly Property Bd_MaxAftrek_Lijfrente() As Double Implements ITarieven.Bd_MaxAftrek_Lijfrente
         Get
             Return _Bd_MaxAftrek_Lijfrente
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxArbeidsKortingLaag() As Double
+    ReadOnly Property Bd_MaxArbeidsKortingLaag() As Double Implements ITarieven.Bd_MaxArbeidsKortingLaag
         Get
             Return _Bd_MaxArbeidsKortingLaag
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxDagInkomen() As Double
+    ReadOnly Property Bd_MaxDagInkomen() As Double Implements ITarieven.Bd_MaxDagInkomen
         Get
             Return _Bd_WW_MaxDagInkomen
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxGrondslag() As Double
+    ReadOnly Property Bd_MaxGrondslag() As Double Implements ITarieven.Bd_MaxGrondslag
         Get
             Return _Bd_MaxGrondslag
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxInkomenKinderKorting() As Double
+    ReadOnly Property Bd_MaxInkomenKinderKorting() As Double Implements ITarieven.Bd_MaxInkomenKinderKorting
         Get
             Return _Bd_MaxInkomenKinderKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxInkomenOuderenKorting() As Double
+    ReadOnly Property Bd_MaxInkomenOuderenKorting() As Double Implements ITarieven.Bd_MaxInkomenOuderenKorting
         Get
             Return _Bd_MaxInkomenOuderenKorting
         End Get
     End Property
 
-    ReadOnly Property Pc_AfbouwOuderenKorting() As Single
+    ReadOnly Property Pc_AfbouwOuderenKorting() As Single Implements ITarieven.Pc_AfbouwOuderenKorting
         Get
             Return _Pc_AfbouwOuderenKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxPremieSpaar() As Double
+    ReadOnly Property Bd_MaxPremieSpaar() As Double Implements ITarieven.Bd_MaxPremieSpaar
         Get
             Return _Bd_MaxPremieSpaar
         End Get
     End Property
 
-    ReadOnly Property Bd_MaxSpaarloon() As Double
+    ReadOnly Property Bd_MaxSpaarloon() As Double Implements ITarieven.Bd_MaxSpaarloon
         Get
             Return _Bd_MaxSpaarloon
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Artsenkeuring() As Double
+    ReadOnly Property Bd_Min_Artsenkeuring() As Double Implements ITarieven.Bd_Min_Artsenkeuring
         Get
             Return _Bd_Min_Artsenkeuring
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Doelvermogen_PVP() As Double
+    ReadOnly Property Bd_Min_Doelvermogen_PVP() As Double Implements ITarieven.Bd_Min_Doelvermogen_PVP
         Get
             Return _Bd_Min_Doelvermogen_PVP
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_EigenRisico() As Double
+    ReadOnly Property Bd_Min_EigenRisico() As Double Implements ITarieven.Bd_Min_EigenRisico
         Get
             Return _Bd_Min_EigenRisico
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_HLV_Maand() As Double
+    ReadOnly Property Bd_Min_HLV_Maand() As Double Implements ITarieven.Bd_Min_HLV_Maand
         Get
             Return _Bd_Min_HLV_Maand
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Internistenkeuring() As Double
+    ReadOnly Property Bd_Min_Internistenkeuring() As Double Implements ITarieven.Bd_Min_Internistenkeuring
         Get
             Return _Bd_Min_Internistenkeuring
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_InternistenUitgebreid() As Double
+    ReadOnly Property Bd_Min_InternistenUitgebreid() As Double Implements ITarieven.Bd_Min_InternistenUitgebreid
         Get
             Return _Bd_Min_InternistenUitgebreid
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Limiet_ExtraRuimte() As Double
+    ReadOnly Property Bd_Min_Limiet_ExtraRuimte() As Double Implements ITarieven.Bd_Min_Limiet_ExtraRuimte
         Get
             Return _Bd_Min_Limiet_ExtraRuimte
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Poliskosten() As Double
+    ReadOnly Property Bd_Min_Poliskosten() As Double Implements ITarieven.Bd_Min_Poliskosten
         Get
             Return _Bd_Min_Poliskosten
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_PremiePVP() As Double
+    ReadOnly Property Bd_Min_PremiePVP() As Double Implements ITarieven.Bd_Min_PremiePVP
         Get
             Return _Bd_Min_PremiePVP
         End Get
     End Property
 
-    ReadOnly Property Bd_Min_Verzekerd_Bedrag() As Double
+    ReadOnly Property Bd_Min_Verzekerd_Bedrag() As Double Implements ITarieven.Bd_Min_Verzekerd_Bedrag
         Get
             Return _Bd_Min_Verzekerd_Bedrag
         End Get
     End Property
 
-    ReadOnly Property Bd_MinimumLoon() As Double
+    ReadOnly Property Bd_MinimumLoon() As Double Implements ITarieven.Bd_MinimumLoon
         Get
             Return _Bd_MinimumLoon
         End Get
     End Property
 
-    ReadOnly Property Bd_MinInkomen() As Double
+    ReadOnly Property Bd_MinInkomen() As Double Implements ITarieven.Bd_MinInkomen
         Get
             Return _Bd_MinInkomen
         End Get
     End Property
 
-    ReadOnly Property Bd_MinInkomenCombinatieKorting() As Double
+    ReadOnly Property Bd_MinInkomenCombinatieKorting() As Double Implements ITarieven.Bd_MinInkomenCombinatieKorting
         Get
             Return _Bd_MinInkomenCombinatieKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_ModaalInkomen() As Double
+    ReadOnly Property Bd_ModaalInkomen() As Double Implements ITarieven.Bd_ModaalInkomen
         Get
             Return _Bd_ModaalInkomen
         End Get
     End Property
 
-    ReadOnly Property Bd_Omslagpunt_ExtraRuimte() As Double
+    ReadOnly Property Bd_Omslagpunt_ExtraRuimte() As Double Implements ITarieven.Bd_Omslagpunt_ExtraRuimte
         Get
             Return _Bd_Omslagpunt_ExtraRuimte
         End Get
     End Property
 
-    ReadOnly Property Bd_OuderenKorting() As Double
+    ReadOnly Property Bd_OuderenKorting() As Double Implements ITarieven.Bd_OuderenKorting
         Get
             Return _Bd_OuderenKorting
         End Get
@@ -661,13 +661,13 @@ Partial Public Class Tarieven
     ''' Tax credit for elderly people. It is 0 when the return base (bd_RendementsGrondslag) is
     ''' above _Bd_MaxGrondslag times the number of incomes, or when no table row matches.
     ''' </summary>
-    ReadOnly Property Bd_OuderenToeslag(ByVal in_FiscPartners As Boolean, ByVal bd_InkomenAanvrager As Double, ByVal bd_InkomenPartner As Double, ByVal bd_RendementsGrondslag As Double) As Double
+    ReadOnly Property Bd_OuderenToeslag(ByVal in_FiscPartners As Boolean, ByVal bd_InkomenAanvrager As Double, ByVal bd_InkomenPartner As Double, ByVal bd_RendementsGrondslag As Double) As Double Implements ITarieven.Bd_OuderenToeslag
         Get
             Dim an_Inkomens As Integer = 0
             Dim bd_GrensGrondslag As Double
             Dim bd_Toeslag As Double
             Dim index As Integer = UBound(_OuderenToeslag)
-            Dim index_Gevonden As Integer = 0
+            Dim index_Gevonden As Integer = -1
 
             bd_Toeslag = 0
             bd_GrensGrondslag = 0
@@ -712,7 +712,7 @@ Partial Public Class Tarieven
                     index -= 1
                 Loop
 
-                If index_Gevonden > 0 Then
+                If index_Gevonden >= 0 Then
                     ' The credit is the percentage of the return base, but never more than the
                     ' row's maximum. For example, a base of 20000 at 1.5 percent gives 300, capped
                     ' at Bd_MaxToeslag.
@@ -724,44 +724,44 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_OuderKorting() As Double
+    ReadOnly Property Bd_OuderKorting() As Double Implements ITarieven.Bd_OuderKorting
         Get
             Return _Bd_OuderKorting
         End Get
     End Property
 
-    ReadOnly Property Bd_OuderKortingNa65() As Double
+    ReadOnly Property Bd_OuderKortingNa65() As Double Implements ITarieven.Bd_OuderKortingNa65
         Get
             Return _Bd_OuderKortingNa65
         End Get
     End Property
 
-    ReadOnly Property Bd_Overhevelingstoeslag(ByVal bd_Inkomen As Double) As Double
+    ReadOnly Property Bd_Overhevelingstoeslag(ByVal bd_Inkomen As Double) As Double Implements ITarieven.Bd_Overhevelingstoeslag
         Get
             ' Income above _Bd_OverhevelingMaxInk adds nothing.
             Return Math.Min(bd_Inkomen, _Bd_OverhevelingMaxInk) * _Pc_Overheveling / 100
         End Get
     End Property
 
-    ReadOnly Property Bd_Poliskosten_Spaar1Leven() As Double
+    ReadOnly Property Bd_Poliskosten_Spaar1Leven() As Double Implements ITarieven.Bd_Poliskosten_Spaar1Leven
         Get
             Return _Bd_Poliskosten_Spaar1Leven
         End Get
     End Property
 
-    ReadOnly Property Bd_Poliskosten_Spaar2Leven() As Double
+    ReadOnly Property Bd_Poliskosten_Spaar2Leven() As Double Implements ITarieven.Bd_Poliskosten_Spaar2Leven
         Get
             Return _Bd_Poliskosten_Spaar2Leven
         End Get
     End Property
 
-    ReadOnly Property Bd_PremieOpslagPVP() As Double
+    ReadOnly Property Bd_PremieOpslagPVP() As Double Implements ITarieven.Bd_PremieOpslagPVP
         Get
             Return _Bd_PremieOpslagPVP
         End Get
     End Property
 
-    ReadOnly Property Bd_Reiskosten(ByVal in_OvVerkl As Boolean, ByVal an_Km As Byte) As Double
+    ReadOnly Property Bd_Reiskosten(ByVal in_OvVerkl As Boolean, ByVal an_Km As Byte) As Double Implements ITarieven.Bd_Reiskosten
         Get
             Dim index As Integer
 
@@ -784,7 +784,7 @@ Partial Public Class Tarieven
     ''' <summary>
     ''' index is 1-based. Values above the table size return 0.
     ''' </summary>
-    ReadOnly Property Bd_ReiskostenTabel(ByVal index As Byte) As Double
+    ReadOnly Property Bd_ReiskostenTabel(ByVal index As Byte) As Double Implements ITarieven.Bd_ReiskostenTabel
         Get
             index -= 1
 
@@ -796,13 +796,13 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_SchenkingsVrijstelling() As Double
+    ReadOnly Property Bd_SchenkingsVrijstelling() As Double Implements ITarieven.Bd_SchenkingsVrijstelling
         Get
             Return _Bd_SchenkingsVrijstelling
         End Get
     End Property
 
-    ReadOnly Property Bd_Taxatie(ByVal bd_VOV As Double) As Double
+    ReadOnly Property Bd_Taxatie(ByVal bd_VOV As Double) As Double Implements ITarieven.Bd_Taxatie
         Get
             Dim index As Integer
 
@@ -827,7 +827,7 @@ Partial Public Class Tarieven
     ''' Transfer deed cost, using the same bracket table and scan order as the mortgage deed. Zero
     ''' or a negative purchase price returns 0.
     ''' </summary>
-    ReadOnly Property Bd_Transportakte(ByVal bd_Koopsom As Double, ByVal in_GeheelPerceel As Boolean) As Double
+    ReadOnly Property Bd_Transportakte(ByVal bd_Koopsom As Double, ByVal in_GeheelPerceel As Boolean) As Double Implements ITarieven.Bd_Transportakte
         Get
             Dim index As Integer
 
@@ -861,7 +861,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_VermogensBelasting(ByVal bd_Vermogen As Double, ByVal in_Gehuwd As Boolean) As Double
+    ReadOnly Property Bd_VermogensBelasting(ByVal bd_Vermogen As Double, ByVal in_Gehuwd As Boolean) As Double Implements ITarieven.Bd_VermogensBelasting
         Get
             Dim bd_Grondslag As Double = 0
 
@@ -877,25 +877,25 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_VerzekerdBedragOpstal() As Double
+    ReadOnly Property Bd_VerzekerdBedragOpstal() As Double Implements ITarieven.Bd_VerzekerdBedragOpstal
         Get
             Return _Bd_VerzekerdBedragOpstal
         End Get
     End Property
 
-    ReadOnly Property Bd_VrijstellingKapitaal_15jaar() As Double
+    ReadOnly Property Bd_VrijstellingKapitaal_15jaar() As Double Implements ITarieven.Bd_VrijstellingKapitaal_15jaar
         Get
             Return _Bd_VrijstellingKapitaal_15jaar
         End Get
     End Property
 
-    ReadOnly Property Bd_VrijstellingKapitaalBox1() As Double
+    ReadOnly Property Bd_VrijstellingKapitaalBox1() As Double Implements ITarieven.Bd_VrijstellingKapitaalBox1
         Get
             Return _Bd_VrijstellingKapitaalBox1
         End Get
     End Property
 
-    ReadOnly Property Bd_VrijstellingKapitaalBox3() As Double
+    ReadOnly Property Bd_VrijstellingKapitaalBox3() As Double Implements ITarieven.Bd_VrijstellingKapitaalBox3
         Get
             Return _Bd_VrijstellingKapitaalBox3
         End Get
@@ -906,13 +906,13 @@ Partial Public Class Tarieven
     ''' capped at working days times the maximum daily income. The result is a Single, so only about
     ''' 7 significant digits are kept.
     ''' </summary>
-    ReadOnly Property Bd_WW_PremieWerkgever(ByVal bd_Inkomen As Double) As Single
+    ReadOnly Property Bd_WW_PremieWerkgever(ByVal bd_Inkomen As Double) As Single Implements ITarieven.Bd_WW_PremieWerkgever
         Get
             Return CSng(Math.Min(Math.Max(bd_Inkomen - _An_Loondienstvak_Dagen * _Bd_WW_DagFranchise, 0), _An_Loondienstvak_Dagen * _Bd_WW_MaxDagInkomen) * _Pc_WW_Werkgever / 100)
         End Get
     End Property
 
-    ReadOnly Property Bd_WW_PremieWerknemer(ByVal bd_Inkomen As Double) As Single
+    ReadOnly Property Bd_WW_PremieWerknemer(ByVal bd_Inkomen As Double) As Single Implements ITarieven.Bd_WW_PremieWerknemer
         Get
             ' The employee cap subtracts the franchise from the maximum as well. For example, 261
             ' days, a franchise of 20 and a maximum of 200 cap the base at 261 x 180 = 46980.
@@ -922,11 +922,23 @@ Partial Public Class Tarieven
 
     ReadOnly Property Bd_ZelfstandigenAftrek(ByVal bd_Winst As Double) As Double
         Get
-            Return 0
+            ' The row of the fiscal year with the highest Bd_Winst_Van that the profit reaches. No
+            ' such row returns 0.
+            Dim bd_Aftrek As Double = 0
+            Dim bd_WinstVan As Double = Double.MinValue
+
+            For Each aftrek As ZelfstandigenAftrekStructure In _ZelfstandigenAftrek
+                If aftrek.Jr_Aftrek = _Jr_Fiscaal And bd_Winst >= aftrek.Bd_Winst_Van And aftrek.Bd_Winst_Van > bd_WinstVan Then
+                    bd_Aftrek = aftrek.Bd_Aftrek
+                    bd_WinstVan = aftrek.Bd_Winst_Van
+                End If
+            Next
+
+            Return bd_Aftrek
         End Get
     End Property
 
-    ReadOnly Property Bd_ZelfstandigenAftrekInJaar(ByVal jr As Integer) As Double
+    ReadOnly Property Bd_ZelfstandigenAftrekInJaar(ByVal jr As Integer) As Double Implements ITarieven.Bd_ZelfstandigenAftrekInJaar
         Get
             Dim bd_Aftrek As Double = 0
             Dim index As Short
@@ -946,14 +958,14 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Bd_ZFW_Werkgever(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double
+    ReadOnly Property Bd_ZFW_Werkgever(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double Implements ITarieven.Bd_ZFW_Werkgever
         Get
             ' The cap on income applies before the percentage, and the result is never below 0.
             Return Math.Max(0, Math.Min(bd_Inkomen, _Bd_ZFW_MaxGrondslag) * _Pc_ZFW_Werkgever / 100)
         End Get
     End Property
 
-    ReadOnly Property Bd_ZFW_Werknemer(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double
+    ReadOnly Property Bd_ZFW_Werknemer(ByVal bd_Inkomen As Double, ByVal in_65Jaar As Boolean) As Double Implements ITarieven.Bd_ZFW_Werknemer
         Get
             ' The nominal amount is added even when income is zero or negative.
             Return Math.Min(bd_Inkomen, _Bd_ZFW_MaxGrondslag) * _Pc_ZFW_Werknemer / 100 + _Bd_ZFW_Nominaal
@@ -963,7 +975,7 @@ Partial Public Class Tarieven
     ''' <summary>
     ''' cd_Fonds is 1-based. Out-of-range codes return 0.
     ''' </summary>
-    ReadOnly Property Cd_Categorie(ByVal cd_Fonds As Integer) As Integer
+    ReadOnly Property Cd_Categorie(ByVal cd_Fonds As Integer) As Integer Implements ITarieven.Cd_Categorie
         Get
             cd_Fonds -= 1
 
@@ -978,7 +990,7 @@ Partial Public Class Tarieven
     ''' <summary>
     ''' The first fund with this code wins. No match returns 0.
     ''' </summary>
-    ReadOnly Property Cd_CategorieByCode(ByVal Om_FondsCode As String) As Single
+    ReadOnly Property Cd_CategorieByCode(ByVal Om_FondsCode As String) As Single Implements ITarieven.Cd_CategorieByCode
         Get
             Dim index As Integer
 
@@ -993,7 +1005,7 @@ Partial Public Class Tarieven
     ''' <summary>
     ''' Out-of-range codes return an empty string.
     ''' </summary>
-    ReadOnly Property Cd_HDN_CodeFondsMij(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Cd_HDN_CodeFondsMij(ByVal cd_Fonds As Integer) As String Implements ITarieven.Cd_HDN_CodeFondsMij
         Get
             cd_Fonds -= 1
 
@@ -1005,7 +1017,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Cd_HDN_LX_CodeFondsMij(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Cd_HDN_LX_CodeFondsMij(ByVal cd_Fonds As Integer) As String Implements ITarieven.Cd_HDN_LX_CodeFondsMij
         Get
             cd_Fonds -= 1
 
@@ -1017,7 +1029,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Cd_Hypotheekvorm(ByVal cd_Fonds As Integer) As Integer
+    ReadOnly Property Cd_Hypotheekvorm(ByVal cd_Fonds As Integer) As Integer Implements ITarieven.Cd_Hypotheekvorm
         Get
             cd_Fonds -= 1
 
@@ -1029,7 +1041,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Cd_Maatschappij(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Cd_Maatschappij(ByVal cd_Fonds As Integer) As String Implements ITarieven.Cd_Maatschappij
         Get
             cd_Fonds -= 1
 
@@ -1041,19 +1053,19 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Cd_Valuta() As Integer
+    ReadOnly Property Cd_Valuta() As Integer Implements ITarieven.Cd_Valuta
         Get
             Return _Cd_Valuta
         End Get
     End Property
 
-    ReadOnly Property Dt_AOWToeslag() As Date
+    ReadOnly Property Dt_AOWToeslag() As Date Implements ITarieven.Dt_AOWToeslag
         Get
             Return _Dt_AOW_Toeslag
         End Get
     End Property
 
-    ReadOnly Property Dt_LevensloopPeildatum() As Date
+    ReadOnly Property Dt_LevensloopPeildatum() As Date Implements ITarieven.Dt_LevensloopPeildatum
         Get
             Return _Dt_LevensloopPeildatum
         End Get
@@ -1063,7 +1075,7 @@ Partial Public Class Tarieven
     ''' Matches on both company and description. The first match wins, and no match returns an empty
     ''' string.
     ''' </summary>
-    Function GetFondsHDNCode(ByVal cd_Mij As String, ByVal cd As String, ByVal Om As String) As String
+    Function GetFondsHDNCode(ByVal cd_Mij As String, ByVal cd As String, ByVal Om As String) As String Implements ITarieven.GetFondsHDNCode
         Dim index As Short
 
         For index = CShort(LBound(_FondsRendement)) To CShort(UBound(_FondsRendement))

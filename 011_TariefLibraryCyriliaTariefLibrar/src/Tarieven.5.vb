@@ -6,7 +6,7 @@ Imports TariefLibrary.Cyrilia.TariefLibrary.Tarieven
 Partial Public Class Tarieven
     Implements ITarieven
 
-    Public Function GetFondsId(ByVal cd_Mij As String, ByVal cd As String) As Integer
+    Public Function GetFondsId(ByVal cd_Mij As String, ByVal cd As String) As Integer Implements ITarieven.GetFondsId
         ' Returns the zero-based array index, unlike GetFondsNr and GetFondsNrByCode, which return
         ' index plus one.
         Dim a As Short
@@ -19,7 +19,7 @@ Partial Public Class Tarieven
     End Function
 
 
-    Public Function GetFondsNr(ByVal cd_Maatschappij As String, ByVal cd_Hypotheekvorm As Integer, ByVal Om_Fonds As String) As Integer
+    Public Function GetFondsNr(ByVal cd_Maatschappij As String, ByVal cd_Hypotheekvorm As Integer, ByVal Om_Fonds As String) As Integer Implements ITarieven.GetFondsNr
         Dim a As Integer
         Dim b As Integer
         b = 0
@@ -51,7 +51,7 @@ Partial Public Class Tarieven
         Return b
     End Function
 
-    Public Function GetFondsNrByCode(ByVal cd_Maatschappij As String, ByVal cd_Hypotheekvorm As Integer, ByVal Om_Code As String) As Integer
+    Public Function GetFondsNrByCode(ByVal cd_Maatschappij As String, ByVal cd_Hypotheekvorm As Integer, ByVal Om_Code As String) As Integer Implements ITarieven.GetFondsNrByCode
         Dim a As Integer
 
         ' Unlike the ByCode properties, this match ignores case and is limited to the given
@@ -68,7 +68,7 @@ Partial Public Class Tarieven
         Return 0
     End Function
 
-    Public Function GetKoopsubsidieOpslag(ByVal bd_Inkomen As Double, ByVal Lft As Integer) As Single
+    Public Function GetKoopsubsidieOpslag(ByVal bd_Inkomen As Double, ByVal Lft As Integer) As Single Implements ITarieven.GetKoopsubsidieOpslag
         ' Without a connection string there is no database to ask, and 0 is returned instead.
         If _Om_Connectionstring = "" Then
             Return 0
@@ -101,7 +101,7 @@ Partial Public Class Tarieven
         Return pc_Opslag
     End Function
 
-    Public Function GetPcWGAAanvullend(ByVal Pc_AO As Single) As Single
+    Public Function GetPcWGAAanvullend(ByVal Pc_AO As Single) As Single Implements ITarieven.GetPcWGAAanvullend
         If _Om_Connectionstring = "" Then
             Return 0
         End If
@@ -131,7 +131,7 @@ Partial Public Class Tarieven
         Return pc_Uitkering
     End Function
 
-    Public Function GetPunten(ByVal cd_Maatschappij As String, ByVal cd_VraagNr As Integer, ByVal cd_AntwoordNr As Integer) As Integer
+    Public Function GetPunten(ByVal cd_Maatschappij As String, ByVal cd_VraagNr As Integer, ByVal cd_AntwoordNr As Integer) As Integer Implements ITarieven.GetPunten
         Dim a As Integer
         For a = LBound(_Portfolio) To UBound(_Portfolio)
             ' The first row matching company, question and answer wins, and 0 is returned when
@@ -144,7 +144,7 @@ Partial Public Class Tarieven
         Return 0
     End Function
 
-    Public Function GetWoonquote(ByVal cd_Mij As String, ByVal pc_Toetsrente As Single, ByVal bd_Inkomen As Double, ByVal an_LeeftijdInJaren As Integer) As Single
+    Public Function GetWoonquote(ByVal cd_Mij As String, ByVal pc_Toetsrente As Single, ByVal bd_Inkomen As Double, ByVal an_LeeftijdInJaren As Integer) As Single Implements ITarieven.GetWoonquote
         If _Om_Connectionstring = "" Then
             Return 0
         End If
@@ -180,7 +180,7 @@ Partial Public Class Tarieven
         Return pc_Woonquote
     End Function
 
-    ReadOnly Property In_Bonusfonds(ByVal cd_Fonds As Integer) As Boolean
+    ReadOnly Property In_Bonusfonds(ByVal cd_Fonds As Integer) As Boolean Implements ITarieven.In_Bonusfonds
         Get
             ' cd_Fonds is ByVal, so turning the one-based fund number into an array index leaves
             ' the caller's value alone. 0 or a number past the end returns False.
@@ -192,7 +192,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Jr_EigenHistorie(ByVal cd_Fonds As Integer) As Integer
+    ReadOnly Property Jr_EigenHistorie(ByVal cd_Fonds As Integer) As Integer Implements ITarieven.Jr_EigenHistorie
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -202,7 +202,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Jr_EigenHistorieByCode(ByVal Om_FondsCode As String) As Integer
+    ReadOnly Property Jr_EigenHistorieByCode(ByVal Om_FondsCode As String) As Integer Implements ITarieven.Jr_EigenHistorieByCode
         Get
             Dim a As Short
             For a = LBound(_FondsRendement) To UBound(_FondsRendement)
@@ -274,11 +274,11 @@ Partial Public Class Tarieven
         End Set
     End Property
 
-    Public Function GetNormjaar() As Integer
+    Public Function GetNormjaar() As Integer Implements ITarieven.GetNormjaar
         Return _Jr_Norm
     End Function
 
-    Public Function HasNormjaar(ByVal jr_Norm As Integer) As Boolean
+    Public Function HasNormjaar(ByVal jr_Norm As Integer) As Boolean Implements ITarieven.HasNormjaar
         Dim strSQL As String = ""
         Dim hasRows As Boolean = False
         Using cn As New OleDb.OleDbConnection(_Om_Connectionstring)
@@ -298,7 +298,7 @@ Partial Public Class Tarieven
         Return hasRows
     End Function
 
-    Public Function HasNormmaand(ByVal jr_Norm As Integer, ByVal mnd_Norm As Byte) As Boolean
+    Public Function HasNormmaand(ByVal jr_Norm As Integer, ByVal mnd_Norm As Byte) As Boolean Implements ITarieven.HasNormmaand
         Dim strSQL As String = ""
         Dim hasRows As Boolean = False
         Using cn As New OleDb.OleDbConnection(_Om_Connectionstring)
@@ -330,13 +330,13 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    WriteOnly Property Om_ConnectionString() As String
+    WriteOnly Property Om_ConnectionString() As String Implements ITarieven.Om_ConnectionString
         Set(ByVal Val As String)
             _Om_Connectionstring = Val
         End Set
     End Property
 
-    ReadOnly Property Om_Fonds(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Om_Fonds(ByVal cd_Fonds As Integer) As String Implements ITarieven.Om_Fonds
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -346,7 +346,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Om_FondsCode(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Om_FondsCode(ByVal cd_Fonds As Integer) As String Implements ITarieven.Om_FondsCode
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -356,7 +356,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Om_Id(ByVal cd_Fonds As Integer) As String
+    ReadOnly Property Om_Id(ByVal cd_Fonds As Integer) As String Implements ITarieven.Om_Id
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -366,7 +366,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Om_ReiskostenTabel(ByVal index As Byte) As String
+    ReadOnly Property Om_ReiskostenTabel(ByVal index As Byte) As String Implements ITarieven.Om_ReiskostenTabel
         Get
             Dim an_frequentie As Byte
             Dim Om_Staffel As String = ""
@@ -402,7 +402,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Om_Tariefgroep(ByVal cd_Tariefgroep As Integer) As String
+    ReadOnly Property Om_Tariefgroep(ByVal cd_Tariefgroep As Integer) As String Implements ITarieven.Om_Tariefgroep
         Get
             cd_Tariefgroep = cd_Tariefgroep - 1
             If cd_Tariefgroep >= LBound(_Tariefgroep) And cd_Tariefgroep <= UBound(_Tariefgroep) Then
@@ -418,7 +418,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_Aankoopkosten(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_Aankoopkosten(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_Aankoopkosten
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -488,7 +488,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_Beheerskosten(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_Beheerskosten(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_Beheerskosten
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -498,7 +498,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeheerskostenBeheerder(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeheerskostenBeheerder(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeheerskostenBeheerder
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -508,7 +508,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeheerskostenGarantie(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeheerskostenGarantie(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeheerskostenGarantie
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -518,7 +518,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeheerskostenMij(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeheerskostenMij(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeheerskostenMij
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -536,7 +536,7 @@ Partial Public Class Tarieven
 
     ReadOnly Property Pc_BelastingSchijf( _
     ByVal schijf As Byte, _
-    ByVal in_InkomenUitArbeid As Boolean) As Single
+    ByVal in_InkomenUitArbeid As Boolean) As Single Implements ITarieven.Pc_BelastingSchijf
         Get
             ' A schijf of 0 goes negative and throws an OverflowException on the Byte. Numbers
             ' past the last bracket return 0.
@@ -553,7 +553,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BelastingSchijfBox2(ByVal schijf As Byte) As Single
+    ReadOnly Property Pc_BelastingSchijfBox2(ByVal schijf As Byte) As Single Implements ITarieven.Pc_BelastingSchijfBox2
         Get
             schijf = schijf - 1
             If schijf >= LBound(_BelastingschijfBox2) And schijf <= UBound(_BelastingschijfBox2) Then
@@ -564,7 +564,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingAandelen(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeleggingAandelen(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeleggingAandelen
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -574,7 +574,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingAandelenByCode(ByVal Om_FondsCode As String) As Single
+    ReadOnly Property Pc_BeleggingAandelenByCode(ByVal Om_FondsCode As String) As Single Implements ITarieven.Pc_BeleggingAandelenByCode
         Get
             Dim a As Short
             For a = LBound(_FondsRendement) To UBound(_FondsRendement)
@@ -586,7 +586,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingDeposito(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeleggingDeposito(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeleggingDeposito
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -596,7 +596,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingDepositoByCode(ByVal Om_FondsCode As String) As Single
+    ReadOnly Property Pc_BeleggingDepositoByCode(ByVal Om_FondsCode As String) As Single Implements ITarieven.Pc_BeleggingDepositoByCode
         Get
             Dim a As Short
             For a = LBound(_FondsRendement) To UBound(_FondsRendement)
@@ -608,7 +608,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingEmerging(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeleggingEmerging(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeleggingEmerging
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -618,7 +618,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingEmergingByCode(ByVal Om_FondsCode As String) As Single
+    ReadOnly Property Pc_BeleggingEmergingByCode(ByVal Om_FondsCode As String) As Single Implements ITarieven.Pc_BeleggingEmergingByCode
         Get
             Dim a As Short
             For a = LBound(_FondsRendement) To UBound(_FondsRendement)
@@ -630,7 +630,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingMix(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeleggingMix(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeleggingMix
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
@@ -640,7 +640,7 @@ Partial Public Class Tarieven
         End Get
     End Property
 
-    ReadOnly Property Pc_BeleggingObligatie(ByVal cd_Fonds As Integer) As Single
+    ReadOnly Property Pc_BeleggingObligatie(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_BeleggingObligatie
         Get
             cd_Fonds = cd_Fonds - 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then

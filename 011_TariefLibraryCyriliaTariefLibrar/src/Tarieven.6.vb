@@ -289,7 +289,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoAandelen(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoAandelen
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoAandelen
             Else
@@ -315,7 +315,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoDeposito(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoDeposito
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoDeposito
             Else
@@ -337,7 +337,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoEmerging(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoEmerging
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoEmerging
             Else
@@ -359,7 +359,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoMix(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoMix
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoMix
             Else
@@ -370,7 +370,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoObligatie(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoObligatie
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoObligatie
             Else
@@ -392,7 +392,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_ValutaRisicoVastgoed(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_ValutaRisicoVastgoed
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_ValutaRisicoVastgoed
             Else
@@ -414,7 +414,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_Verkoopkosten(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_Verkoopkosten
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_Verkoopkosten
             Else
@@ -425,7 +425,7 @@ Partial Public Class Tarieven
 
     Public ReadOnly Property Pc_VoorbeeldRendement(ByVal cd_Fonds As Integer) As Single Implements ITarieven.Pc_VoorbeeldRendement
         Get
-            cd_Fonds = -1   'Bij deze versie komen alleen overige beleggingen voor
+            cd_Fonds -= 1
             If cd_Fonds >= LBound(_FondsRendement) And cd_Fonds <= UBound(_FondsRendement) Then
                 Return _FondsRendement(cd_Fonds).Pc_Voorbeeld
             Else
@@ -534,7 +534,7 @@ Partial Public Class Tarieven
     Private Function GetLeeftijdInJaren(ByVal datum1 As Date, ByVal datum2 As Date) As Integer
         Dim leeftijdInJaren As Integer = 0
 
-        If datum1.DayOfYear <= datum2.DayOfYear Then
+        If datum1.Month * 100 + datum1.Day <= datum2.Month * 100 + datum2.Day Then
             leeftijdInJaren = datum2.Year - datum1.Year
         Else
             leeftijdInJaren = datum2.Year - datum1.Year - 1

@@ -91,6 +91,26 @@ Partial Public Class Tarieven
     End Property
 
     ''' <summary>
+    ''' Returns the test info of a lender's arrangement. The exact arrangement wins, then the
+    ''' lender's arrangement 0, then the default lender "XX". With none, every field keeps its
+    ''' default (False, 0).
+    ''' </summary>
+    Public Function GetGhfToetsInfo(ByVal cd_Mij As String, ByVal cd_Arrangement As Int16) As GhfToetsInfoStructure
+        Dim toetsInfo As GhfToetsInfoStructure? = Nothing
+
+        For i As Int16 = 1 To _Arrangementen.Length - 1
+            If _Arrangementen(i).Cd_Mij = cd_Mij And _Arrangementen(i).GhfToetsInfo.HasValue Then
+                If _Arrangementen(i).Cd_Arrangement = cd_Arrangement Then Return _Arrangementen(i).GhfToetsInfo.Value
+                If _Arrangementen(i).Cd_Arrangement = 0 Then toetsInfo = _Arrangementen(i).GhfToetsInfo
+            End If
+        Next
+
+        If toetsInfo.HasValue Then Return toetsInfo.Value
+        If cd_Mij <> "XX" Then Return GetGhfToetsInfo("XX", cd_Arrangement)
+        Return New GhfToetsInfoStructure
+    End Function
+
+    ''' <summary>
     ''' Returns the first norm whose Cd_Mij equals cd_Mij; later duplicates are ignored. Without
     ''' such a norm the "XX" norm is used, and the result is Nothing if that is missing too.
     ''' </summary>
@@ -149,11 +169,11 @@ Partial Public Class Tarieven
     End Function
 
     ''' <summary>
-    ''' Not part of ITarieven, so only callers holding a Tarieven reach it. For norm years before
+    ''' Also part of ITarieven, so COM clients reach it as well. For norm years before
     ''' 2023, pc_Rente is ignored and the fixed term-based percentages apply. From 2023 on, both
     ''' rate and term go to Nhg.GetPc_Studielening.
     ''' </summary>
-    Public Function Get_Pc_MaandlastStudieleningV2(ByVal pc_Rente As Single, ByVal an_Mnd_Looptijd As Integer) As Single
+    Public Function Get_Pc_MaandlastStudieleningV2(ByVal pc_Rente As Single, ByVal an_Mnd_Looptijd As Integer) As Single Implements ITarieven.Get_Pc_MaandlastStudieleningV2
         If _Jr_Norm < 2023 Then
             Return Get_Pc_MaandlastStudielening(an_Mnd_Looptijd)
         Else

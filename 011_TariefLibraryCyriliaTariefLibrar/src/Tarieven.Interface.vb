@@ -472,5 +472,10 @@ Public Interface ITarieven
   ReadOnly Property Pc_ForfaitairRendementSpaar As Single
   ReadOnly Property Pc_ForfaitairRendementBelegging As Single
   ReadOnly Property Pc_ForfaitairRendementSchulden As Single
+  Function GetPc_CHF_Factor(bd_Inkomen As Double, in_65 As Boolean, pc_Rente As Single) As Single
+  Function GetPc_InkomenMeetellen(cd_Mij As String, cd_Arrangement As Int16, cd_Inkomensvorm As ENUM_InkomensvormType, cd_InkomenSpec As Int16) As Single
+  Function GetOm_InkomenMeetellen(cd_Mij As String, cd_Arrangement As Int16, cd_Inkomensvorm As ENUM_InkomensvormType, cd_InkomenSpec As Int16) As String
+  Function Get_Toetsmethode(cd_Mij As String, cd_Arrangement As Int16, cd_Kredietvorm As ENUM_KredietvormType) As ENUM_ToetsmethodeType
+  Function GetBeperkingInkomen(cd_Mij As String, cd_Arrangement As Int16, cd_InkomenOnderdeel As ENUM_InkomenOnderdeelType) As Tarieven.BeperkingInkomenStructure?
 
 End Interface

@@ -314,7 +314,7 @@ Partial Public Class Tarieven
     ''' _Jr_AfbouwEinde on, the final _Pc_AfbouwHypRenteAftrekTot applies. In the years between, the
     ''' rate is reduced step by step and never drops below the final rate.
     ''' </summary>
-    Function Get_Pc_MaxAftrek(ByVal Jaar As Integer) As Single
+    Function Get_Pc_MaxAftrek(ByVal Jaar As Integer) As Single Implements ITarieven.Get_Pc_MaxAftrek
         Dim Pc_MaxAftrek As Single = 0
         If Jaar < _Jr_AfbouwHypRenteAftrek Then
             Return _Pc_AfbouwHypRenteAftrekVanaf
