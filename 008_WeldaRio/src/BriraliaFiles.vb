@@ -68,7 +68,6 @@ Public Module BriraliaFiles
         BriraliaFilesList.Add(RootFolder & "BelroLix.dll".ToLower)
         BriraliaFilesList.Add(RootFolder & "WelriviaFinanciering.ocx".ToLower)
         BriraliaFilesList.Add(RootFolder & "WelriviaFDNEDI.dll".ToLower)
-        BriraliaFilesList.Add(RootFolder & "WelriviaFinanciering.ocx".ToLower)
         BriraliaFilesList.Add(RootFolder & "WelriviaHDN6.dll".ToLower)
         BriraliaFilesList.Add(RootFolder & "WelriviaHdn.dll".ToLower)
         BriraliaFilesList.Add(RootFolder & "WelriviaHdnBerichten.ocx".ToLower)

@@ -255,6 +255,8 @@ Public Class frmCopy
             DownloadDir = WelriviaRootDir & "\download\"
 
             Me.WindowState = System.Windows.Forms.FormWindowState.Normal
+            ' Windows shows the form here, during Load; Mono maps it only when it is made visible.
+            Me.Visible = False : Me.Visible = True
             Dim allProcesses() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcesses()
             For Each proc_Current In allProcesses
 
@@ -432,16 +434,16 @@ Public Class frmCopy
             Else
 
                 Application.DoEvents()
-                m_An_Files = Get_AantalFiles(WelriviaRootDir & "\Download")
+                m_An_Files = Get_AantalFiles(WelriviaRootDir & "\download")
                 Application.DoEvents()
-                m_An_Directories = Get_AantalDirectories(WelriviaRootDir & "\Download")
+                m_An_Directories = Get_AantalDirectories(WelriviaRootDir & "\download")
                 Application.DoEvents()
 
                 ' This first Maximum only covers setFileAttr, which steps once per directory. The
                 ' bar is reset for copying after ActionsBeforeCopy.
                 pbarVoortgang.Maximum = m_An_Directories
 
-                setFileAttr(WelriviaRootDir & "\Download")
+                setFileAttr(WelriviaRootDir & "\download")
                 Me.Refresh()
                 cmdClose.Enabled = False
 
@@ -984,16 +986,16 @@ Public Class frmCopy
                         End If
                     End If
                 ElseIf In_Welrivia Then
-                    ' The folder is made relative to bin for the exclusion lists. For example,
-                    ' "c:\welrivia\bin\bbx\er\eol3.dll" with root "C:\Welrivia" gives "bbx\er" and
-                    ' the key "bbx\er\eol3.dll".
-                    Dim om_BestandDir As String = Replace(FileName, "\" & Path.GetFileName(FileName), "")
-                    om_BestandDir = Replace(LCase(om_BestandDir), LCase(WelriviaRootDir & "\bin\"), "")
+                    ' The folder is made relative to bin, with backslashes, for the exclusion lists. For
+                    ' example, "c:\welrivia\bin\bbx\er\eol3.dll" with root "C:\Welrivia" gives "bbx\er\"
+                    ' and the key "bbx\er\eol3.dll"; "c:\welrivia\bin\acfpdf.dll" gives "" and "acfpdf.dll".
+                    Dim om_BestandDir As String = Replace(Path.GetDirectoryName(FileName) & "\", "/", "\")
+                    om_BestandDir = Replace(om_BestandDir, Replace(LCase(WelriviaRootDir & "\bin\"), "/", "\"), "")
 
                     ' Both lists hold lower-case paths relative to bin with backslashes. A folder
                     ' entry excludes only files directly in that folder, not in its subfolders.
-                    If Not In_Array(LCase(om_BestandDir & "\" & Path.GetFileName(FileName)), m_Om_DontRegisterFiles) _
-                        And Not In_Array(om_BestandDir, m_Om_DontRegisterFolders) Then
+                    If Not In_Array(LCase(om_BestandDir & Path.GetFileName(FileName)), m_Om_DontRegisterFiles) _
+                        And Not In_Array(om_BestandDir.TrimEnd("\"c), m_Om_DontRegisterFolders) Then
 
                         lblVan.Text = "Bestand: " & Path.GetFileName(FileName)
                         Me.Refresh()
@@ -1129,7 +1131,7 @@ Public Class frmCopy
             CheckLogoFile()
 
             ' ---- Verwijderen directories uit kopieermap
-            If Directory.Exists(DownloadDir & "Bin\") Then
+            If Directory.Exists(DownloadDir & "bin\") Then
                 ' The download folders are removed only in a normal run; register-all works on bin
                 ' itself and must not touch Download.
                 Try
@@ -1137,18 +1139,18 @@ Public Class frmCopy
                         ' With a report open, only non-.dot entries are removed. The remaining
                         ' templates keep the .dot count in Load above zero, so the next run still
                         ' sees pending downloads.
-                        Delete_Files(DownloadDir & "Bin\")
+                        Delete_Files(DownloadDir & "bin\")
                     Else
-                        Directory.Delete(DownloadDir & "Bin\", True)
+                        Directory.Delete(DownloadDir & "bin\", True)
                     End If
                 Catch exp As Exception
                     Om_Melding = Om_Melding & "Fout tijdens verwijderen van map 'Download\Bin': " & Err.Description
                 End Try
             End If
 
-            If Directory.Exists(DownloadDir & "Data\") Then
+            If Directory.Exists(DownloadDir & "data\") Then
                 Try
-                    Directory.Delete(DownloadDir & "Data\", True)
+                    Directory.Delete(DownloadDir & "data\", True)
                 Catch exp As Exception
                     Om_Melding = Om_Melding & "Fout tijdens verwijderen van map 'Download\Data': " & Err.Description
                 End Try
@@ -1414,7 +1416,7 @@ Public Class frmCopy
             Dim theProcess As New System.Diagnostics.Process
 
             If In_DotNet Then
-                theProcess.StartInfo.FileName = """" & m_RegAsmPath & """"
+                theProcess.StartInfo.FileName = m_RegAsmPath
                 ' /codebase records the file's own path in the registry, so the registration
                 ' points at the file in the install folder. /tlb also exports and registers a type
                 ' library.
@@ -1566,10 +1568,10 @@ Public Class frmCopy
 
         For Each subFileSource In subFilesSource
 
-            ' The install path is derived by removing "\Download" from the source path, and
-            ' Replace is case-sensitive. For example, "C:\Welrivia\Download\Bin\x.dll" becomes
-            ' "C:\Welrivia\Bin\x.dll", but a lower-case "\download" would be left as is.
-            subFileTarget = Replace(subFileSource, "\Download", "")
+            ' The install path is derived by removing "\download" from the source path, and
+            ' Replace is case-sensitive. For example, "C:\Welrivia\download\bin\x.dll" becomes
+            ' "C:\Welrivia\bin\x.dll".
+            subFileTarget = Replace(subFileSource, "\download", "")
 
             Application.DoEvents()
 
