@@ -524,14 +524,14 @@ Public Class Ghf
 			End If
 
 			'Bereken de woonquote:
-			_Pc_Woonquote = _Tarieven.Nhg.GetToegestaneFinLast(dblInkomenKlein, _In_BuitenlandsInkomen(siAnv1), False, (_Leeftijd(siAnv1) + ((Jaar - 1) * 12)) >= _Lt_AOW(siAnv1), _Pc_Ghf_Toetsrente)
+			_Pc_Woonquote = _Tarieven.Nhg.GetPc_Toegestane_FinLast(dblInkomenKlein, _In_BuitenlandsInkomen(siAnv1), False, (_Leeftijd(siAnv1) + ((Jaar - 1) * 12)) >= _Lt_AOW(siAnv1), _Pc_Ghf_Toetsrente)
 
 			If _In_OpslagWoonquote And _Tarieven.Nhg.Pc_OpslagWoonquote > 0 Then
 				' The surcharge applies only to test income from the minimum up to but not
 				' including the maximum. It is capped at the rate that applies at the maximum
 				' income.
 				If dblInkomenKlein >= _Tarieven.Nhg.Bd_OpslagInkomenMin And dblInkomenKlein < _Tarieven.Nhg.Bd_OpslagInkomenMax Then
-					Dim sngWoonquoteMax As Single = _Tarieven.Nhg.GetToegestaneFinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, _In_BuitenlandsInkomen(siAnv1), False, (_Leeftijd(siAnv1) + ((Jaar - 1) * 12)) >= _Lt_AOW(siAnv1), _Pc_Ghf_Toetsrente)
+					Dim sngWoonquoteMax As Single = _Tarieven.Nhg.GetPc_Toegestane_FinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, _In_BuitenlandsInkomen(siAnv1), False, (_Leeftijd(siAnv1) + ((Jaar - 1) * 12)) >= _Lt_AOW(siAnv1), _Pc_Ghf_Toetsrente)
 					_Pc_Woonquote = Math.Min(_Pc_Woonquote + _Tarieven.Nhg.Pc_OpslagWoonquote, sngWoonquoteMax)
 				End If
 			End If

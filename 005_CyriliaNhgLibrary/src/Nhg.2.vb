@@ -43,6 +43,51 @@ Partial Public Class Nhg
         End Get
     End Property
 
+    ''' <summary>
+    ''' The value limit with NHG: for a purchase Bd_MaxHypotheekPand, otherwise the refinancing
+    ''' limit, both on Bd_WaardePand and so capped at the NHG cost limit.
+    ''' </summary>
+    Public Function GetMaxHypotheekMarktwaardeNHG() As Double Implements INhg.GetMaxHypotheekMarktwaardeNHG
+        If _In_Aankoop Then Return Bd_MaxHypotheekPand(_Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopNieuwbouw, Bd_WaardePand)
+        Return Bd_MaxHypotheekPandOversluiten(Bd_WaardePand)
+    End Function
+
+    ''' <summary>
+    ''' The value limit without NHG: the market value at the maximum collateral percentage (the EBV
+    ''' one when the case has EBV), with no cost cap. Example: 300000 at 100% gives 300000.
+    ''' </summary>
+    Public Function GetMaxHypotheekMarktwaarde() As Double Implements INhg.GetMaxHypotheekMarktwaarde
+        Return Math.Round(Bd_Marktwaarde * IIf(In_HasEbv(), _Tarieven.Ghf.Pc_MaxOnderpandEBV, _Tarieven.Ghf.Pc_MaxOnderpand) / 100)
+    End Function
+
+    ''' <summary>
+    ''' The value limit of the lender's own collateral norm (Tbl_Mij_GhfNormOnderpand): Pc_Norm of
+    ''' the execution value or of the market value, Pc_NormAlternatief where the norm depends on a
+    ''' Randstad postcode, a self-employed applicant or a purchase that the case has. Without a norm,
+    ''' or with a norm that follows NHG, the market-value limit without NHG applies.
+    ''' </summary>
+    Public Function GetMaxHypotheekOnderpandGhf() As Double Implements INhg.GetMaxHypotheekOnderpandGhf
+        Dim norm As TariefLibrary.Cyrilia.TariefLibrary.Tarieven.OnderpandNormStructure? = _Tarieven.GetOnderpandNorm(_Cd_Geldgever, _Cd_Arrangement)
+        If Not norm.HasValue OrElse norm.Value.In_NhgVolgend Then Return GetMaxHypotheekMarktwaarde()
+
+        Dim lc_Bd_Waarde As Double = IIf(_Bd_ExecutieNa <> 0, _Bd_ExecutieNa, _Bd_Executie)
+        Dim lc_In_Alternatief As Boolean = False
+        Select Case norm.Value.Cd_Norm
+            Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onMarktwaarde, TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onMarktwaardeobvOnderpand
+                lc_Bd_Waarde = Bd_Marktwaarde
+            Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onExecutiewaardeObvPostcode
+                lc_In_Alternatief = _In_PostcodeInRandstad
+            Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onExecutiewaardeObvAankoop
+                lc_In_Alternatief = _In_Aankoop
+            Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onExecutiewaardeObvOndernemer
+                For anv As Integer = 1 To _An_Aanvragers
+                    lc_In_Alternatief = lc_In_Alternatief Or _In_Inkomensvorm(anv, 2, 0) Or _In_Inkomensvorm(anv, 3, 0)
+                Next
+        End Select
+
+        Return Math.Round(lc_Bd_Waarde * IIf(lc_In_Alternatief, norm.Value.Pc_NormAlternatief, norm.Value.Pc_Norm) / 100)
+    End Function
+
     Public ReadOnly Property Bd_Marktwaarde As Double Implements INhg.Bd_Marktwaarde
         Get
             ' A cached zero means not yet calculated. Any nonzero _In_Marktwaarde forces a fresh
@@ -106,6 +151,15 @@ Partial Public Class Nhg
 
         Return lc_Bd_Inkomen
 
+    End Function
+
+    ''' <summary>
+    ''' New build: price, extra work, ground-lease buy-off and interest loss, as Bd_WaardeBepaling.
+    ''' Otherwise the valuation after the works, or the valuation before them when that is 0.
+    ''' </summary>
+    Public Function CalcBd_Marktwaarde() As Double Implements INhg.CalcBd_Marktwaarde
+        If _Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopNieuwbouw Then Return Bd_WaardeBepaling
+        Return IIf(_Bd_VovNa = 0, _Bd_Vov, _Bd_VovNa)
     End Function
 
     Private Function CalcBd_MarktwaardeZonderEbv() As Double

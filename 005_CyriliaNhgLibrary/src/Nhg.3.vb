@@ -508,8 +508,8 @@ Partial Public Class Nhg
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivOntvangenAlimentatie, "ontvangenalimentatie")
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWWUitkering, "wwuitkering")
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivANWUitkering, "anwuitkering")
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivNPUitkeringVoorAOW, "npuitkeringvooraow")
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivNPUitkeringNaAOW, "npuitkeringnaaow")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivNabestaandenpensioenVoorAow, "npuitkeringvooraow")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivNabestaandenpensioenNaAow, "npuitkeringnaaow")
                     'BG2020 OverigeUitkering vervangen met twee nieuwe overige uitkeringen
                     'Lees overigeuitkering uit met index 8
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivOverigeUitkering, "overigeuitkering")
@@ -522,17 +522,17 @@ Partial Public Class Nhg
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivLijfrenteUitkering, "lijfrenteuitkering")
                     'BG2019 niet netto AOW als optioneel inkomensvorm meenemen
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivAOW, "aowuitkering")
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWajongUitkering, "wajonguitkering")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWajong, "wajonguitkering")
                     'BG2020 toevoeging inkomensvorm wachtgeld
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWachtgeld, "wachtgeld")
                     'BG2021 toevoeging inkomensvorm rww
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivRWWUitkering, "rwwuitkering")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivRww, "rwwuitkering")
                     'BG2022 toevoeging inkomensvorm waz
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWAZUitkering, "wazuitkering")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWaz, "wazuitkering")
                     'BG2022 toevoeging inkomensvorm wgauitkering
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWGAUitkering, "wgauitkering")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWga, "wgauitkering")
                     'BG2022 toevoeging inkomensvorm ivauitkering
-                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivIVAUitkering, "ivauitkering")
+                    ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivIva, "ivauitkering")
 
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWAOTijdelijk, "waotijdelijk")
                     ReadInkomenSpecificatie(InkomenSpecificatieElement, Application_Ind, ENUM_InkomensvormType.E_ivWAOBlijvend, "waoblijvend")

@@ -38,7 +38,7 @@ Partial Public Class Nhg
                 Next
             Next
 
-            If cd_Inkomensvorm = ENUM_InkomensvormType.LOON Then
+            If cd_Inkomensvorm = ENUM_InkomensvormType.E_ivInkomenUitArbeid Then
                 dienstverbandElement = specificatieElement.SelectSingleNode("cd_dienstverband")
                 If dienstverbandElement IsNot Nothing Then _Cd_Dienstverband(anv_Id, i) = Val(dienstverbandElement.InnerText)
 
@@ -69,7 +69,7 @@ Partial Public Class Nhg
 
                 arbeidsmarktscanElement = specificatieElement.SelectSingleNode("in_arbeidsmarktscan")
                 If arbeidsmarktscanElement IsNot Nothing Then _In_Arbeidsmarktscan(anv_Id, i) = arbeidsmarktscanElement.InnerText
-            ElseIf cd_Inkomensvorm = ENUM_InkomensvormType.OVERIG_INKOMEN Then
+            ElseIf cd_Inkomensvorm = ENUM_InkomensvormType.E_ivOverigeWerkzaamheden Then
                 cdResultaatGemiddeldElement = specificatieElement.SelectSingleNode("cd_gemiddeldresultaat")
                 If cdResultaatGemiddeldElement IsNot Nothing Then _Cd_ResultaatGemiddeldOverig(anv_Id, i) = Val(cdResultaatGemiddeldElement.InnerText)
 
@@ -84,7 +84,7 @@ Partial Public Class Nhg
 
                 bdResultaatJaar3Element = specificatieElement.SelectSingleNode("bd_resultaatjaar3")
                 If bdResultaatJaar3Element IsNot Nothing Then _Bd_ResultaatOverigJaar3(anv_Id, i) = Val(bdResultaatJaar3Element.InnerText) / 12#
-            ElseIf cd_Inkomensvorm = ENUM_InkomensvormType.WINST Then
+            ElseIf cd_Inkomensvorm = ENUM_InkomensvormType.E_ivWinstUitOnderneming Then
                 accountantsverklaringElement = specificatieElement.SelectSingleNode("in_accountantsverklaring")
                 If accountantsverklaringElement IsNot Nothing Then _In_Accountantsverklaring(anv_Id, i) = accountantsverklaringElement.InnerText
 
@@ -110,17 +110,17 @@ Partial Public Class Nhg
         Dim cd_GemiddeldResultaat As ENUM_GemiddeldResultaat = _GhfToetsInfo.Cd_GemiddeldResultaat
 
         ' Outside GHF, or when no method is set, the plain three-year average applies.
-        If _In_Ghf = False Or cd_GemiddeldResultaat = 0 Then cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.GEMIDDELDE
+        If _In_Ghf = False Or cd_GemiddeldResultaat = 0 Then cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.E_gr1xJaar1_1xJaar2_1xJaar3_div3
 
         Select Case cd_GemiddeldResultaat
             ' Each average is capped at year 1. Example with monthly values 3000, 2000 and 1000:
             ' the plain average is 2000 and the weighted one is (9000 + 4000 + 1000) / 6 =
             ' 2333.33. With year 1 at 1500, both become 1500.
-            Case ENUM_GemiddeldResultaat.GEMIDDELDE : Return Math.Min((Bd_Jaar1 + Bd_Jaar2 + Bd_Jaar3) / 3.0#, Bd_Jaar1)
-            Case ENUM_GemiddeldResultaat.GEMIDDELDE_AFKOPPELEN : Return Math.Min((Bd_Jaar1 * 3.0# + Bd_Jaar2 * 2.0# + Bd_Jaar3 * 1.0#) / 6.0#, Bd_Jaar1)
+            Case ENUM_GemiddeldResultaat.E_gr1xJaar1_1xJaar2_1xJaar3_div3 : Return Math.Min((Bd_Jaar1 + Bd_Jaar2 + Bd_Jaar3) / 3.0#, Bd_Jaar1)
+            Case ENUM_GemiddeldResultaat.E_gr3xJaar1_2xJaar2_1xJaar3_div6 : Return Math.Min((Bd_Jaar1 * 3.0# + Bd_Jaar2 * 2.0# + Bd_Jaar3 * 1.0#) / 6.0#, Bd_Jaar1)
             ' This is the same weighted figure, cut by 10% when the book year equals the year of
             ' the test date.
-            Case ENUM_GemiddeldResultaat.GEMIDDELDE_AFKOPPELEN_NEGATIEF : Return Math.Min((Bd_Jaar1 * 3.0# + Bd_Jaar2 * 2.0# + Bd_Jaar3 * 1.0#) / 6.0#, Bd_Jaar1) * IIf(Year(_Dt_Toets) = Jr_Boekjaar, 0.9, 1)
+            Case ENUM_GemiddeldResultaat.E_gr3xJaar1_2xJaar2_1xJaar3_div6_90pc : Return Math.Min((Bd_Jaar1 * 3.0# + Bd_Jaar2 * 2.0# + Bd_Jaar3 * 1.0#) / 6.0#, Bd_Jaar1) * IIf(Year(_Dt_Toets) = Jr_Boekjaar, 0.9, 1)
             ' An unknown method yields zero, and ReCalc then writes that zero into every positive
             ' month.
             Case Else : Return 0
@@ -132,24 +132,24 @@ Partial Public Class Nhg
 
         For anv = 1 To _An_Aanvragers Step 1
             For jr = 0 To 9 Step 1
-                If _In_Inkomensvorm(anv, ENUM_InkomensvormType.WINST, jr) Then
+                If _In_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivWinstUitOnderneming, jr) Then
                     GemiddigResultaat = Calc_GemiddeldResultaatOnderneming(_Bd_ResultaatWinstJaar1(anv, jr), _Bd_ResultaatWinstJaar2(anv, jr), _Bd_ResultaatWinstJaar3(anv, jr), _Jr_ResultaatWinstBoekjaar(anv, jr))
 
                     For mnd = 1 To 10 * 12 Step 1
                         ' Only months that already hold a positive amount take the average. The
                         ' "bd" ranges therefore still decide when this income counts, and zero or
                         ' negative months stay as read.
-                        If _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.WINST, jr, mnd) > 0 Then _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.WINST, jr, mnd) = GemiddigResultaat
+                        If _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivWinstUitOnderneming, jr, mnd) > 0 Then _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivWinstUitOnderneming, jr, mnd) = GemiddigResultaat
                     Next
                 End If
             Next
 
             For jr = 0 To 9 Step 1
-                If _In_Inkomensvorm(anv, ENUM_InkomensvormType.OVERIG_INKOMEN, jr) Then
+                If _In_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, jr) Then
                     GemiddigResultaat = Calc_GemiddeldResultaatOnderneming(_Bd_ResultaatOverigJaar1(anv, jr), _Bd_ResultaatOverigJaar2(anv, jr), _Bd_ResultaatOverigJaar3(anv, jr), _Jr_ResultaatOverigBoekjaar(anv, jr))
 
                     For mnd = 1 To 10 * 12 Step 1
-                        If _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.OVERIG_INKOMEN, jr, mnd) > 0 Then _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.OVERIG_INKOMEN, jr, mnd) = GemiddigResultaat
+                        If _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, jr, mnd) > 0 Then _Bd_Inkomensvorm(anv, ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, jr, mnd) = GemiddigResultaat
                     Next
                 End If
             Next
@@ -204,7 +204,7 @@ Partial Public Class Nhg
                 woonquote += Fetch_Bd_Inkomen(toeslagAanvrager_Anv_Id, mnd, False) * 12.0# * Pc_OpslagWoonquoteTweeverdieners
             End If
 
-            Pc_Quote(mnd) = _Tarieven.Nhg.GetToegestaneFinLast(woonquote, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
+            Pc_Quote(mnd) = _Tarieven.Nhg.GetPc_Toegestane_FinLast(woonquote, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
 
             If In_OpslagWoonquote Then
                 ' The surcharge applies only to an income in [min, max). It is capped at the quote
@@ -214,7 +214,7 @@ Partial Public Class Nhg
                 If In_BasisWoonquote Then In_BasisWoonquote = If(_Tarieven.GetNormjaar < 2016, Fetch_Bd_Inkomen(toeslagAanvrager_Anv_Id, mnd, False) > 0 Or _In_Overleden(toeslagAanvrager_Anv_Id), _An_Aanvragers = 1 Or _In_Overleden(toeslagAanvrager_Anv_Id))
 
                 If In_BasisWoonquote Then
-                    maxLeningBedrag = _Tarieven.Nhg.GetToegestaneFinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
+                    maxLeningBedrag = _Tarieven.Nhg.GetPc_Toegestane_FinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
                     Pc_Quote(mnd) = Min(Pc_Quote(mnd) + _Tarieven.Nhg.Pc_OpslagWoonquote, maxLeningBedrag)
                     ' This is set once any month gets the surcharge and is never reset here.
                     _In_OpslagWoonquote = True

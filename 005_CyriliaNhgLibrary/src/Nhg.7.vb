@@ -94,8 +94,11 @@ Partial Public Class Nhg
         End If
     End Function
 
+    ''' <summary>
+    ''' The maximum mortgage on income under the lender's GHF rules.
+    ''' </summary>
     Public Function GetMaxHypotheekGhf(ByVal pc_Toetsrente As Single) As Double Implements INhg.GetMaxHypotheekGhf
-        Return 0R
+        Return GetMaxHypotheek(pc_Toetsrente, True)
     End Function
 
     ''' <summary>
@@ -136,28 +139,28 @@ Partial Public Class Nhg
             If Not _In_Inkomensvorm(Anv_Id, Cd_Inkomensvorm, Anv_Inkomen) Then Exit For
             Dim Bd As Double = _Bd_Inkomensvorm(Anv_Id, Cd_Inkomensvorm, Anv_Inkomen, Mnd) * Pc_InkomenMeetellen(Cd_Inkomensvorm, Anv_Inkomen) / 100
 
-            If Cd_Inkomensvorm = E_ivWn3 And Not _In_LoonverklaringUWV(Anv_Id, Anv_Inkomen) And Not _In_Arbeidsmarktscan(Anv_Id, Anv_Inkomen) Then
+            If Cd_Inkomensvorm = E_ivInkomenUitArbeid And Not _In_LoonverklaringUWV(Anv_Id, Anv_Inkomen) And Not _In_Arbeidsmarktscan(Anv_Id, Anv_Inkomen) Then
                 If _In_BuitenlandsInkomen(Anv_Id) Then
-                    ApplyBeperkingInkomen(Anv_Id, E_oiInkomenUitBuitenlandInVreemdeValuta, Anv_Inkomen, Mnd, Bd, Bd)
+                    ApplyBeperkingInkomen(Anv_Id, E_ioBuitenlandsInkomen, Anv_Inkomen, Mnd, Bd, Bd)
                 End If
                 ' These limits apply only to salaried income backed by neither a UWV wage
                 ' statement nor a labour market scan. The foreign-currency limit runs first and
                 ' receives the income itself as its amount.
-                ApplyBeperkingInkomen(Anv_Id, E_oiOverwerk, Anv_Inkomen, Mnd, Bd, _Bd_Overwerk(Anv_Id, Anv_Inkomen))
-                ApplyBeperkingInkomen(Anv_Id, E_oiOnregelmatigheidstoeslag, Anv_Inkomen, Mnd, Bd, _Bd_Onregelmatigheidstoeslag(Anv_Id, Anv_Inkomen))
-                ApplyBeperkingInkomen(Anv_Id, E_oiInkomstentoeslag, Anv_Inkomen, Mnd, Bd, _Bd_Inkomstentoeslag(Anv_Id, Anv_Inkomen))
-                ApplyBeperkingInkomen(Anv_Id, E_oiProvisie, Anv_Inkomen, Mnd, Bd, _Bd_Provisie(Anv_Id, Anv_Inkomen))
-                ApplyBeperkingInkomen(Anv_Id, E_oiGratificatie, Anv_Inkomen, Mnd, Bd, _Bd_Gratificatie(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioOverwerk, Anv_Inkomen, Mnd, Bd, _Bd_Overwerk(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioOnregelmatigheidstoeslag, Anv_Inkomen, Mnd, Bd, _Bd_Onregelmatigheidstoeslag(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioInkomstentoeslag, Anv_Inkomen, Mnd, Bd, _Bd_Inkomstentoeslag(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioProvisie, Anv_Inkomen, Mnd, Bd, _Bd_Provisie(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioGratificatie, Anv_Inkomen, Mnd, Bd, _Bd_Gratificatie(Anv_Id, Anv_Inkomen))
 
                 ' The amount passed here is overtime plus irregularity allowance plus commission.
                 ' Income allowance and bonus are left out of it.
-                ApplyBeperkingInkomen(Anv_Id, E_oiMeldingMaxBorg, Anv_Inkomen, Mnd, Bd, _Bd_Overwerk(Anv_Id, Anv_Inkomen) + _Bd_Onregelmatigheidstoeslag(Anv_Id, Anv_Inkomen) + _Bd_Provisie(Anv_Id, Anv_Inkomen))
+                ApplyBeperkingInkomen(Anv_Id, E_ioSomProvisieOnregelmatigheidstoeslagOverwerk, Anv_Inkomen, Mnd, Bd, _Bd_Overwerk(Anv_Id, Anv_Inkomen) + _Bd_Onregelmatigheidstoeslag(Anv_Id, Anv_Inkomen) + _Bd_Provisie(Anv_Id, Anv_Inkomen))
             End If
 
             'Indien normatiefbedrag groter is dan 0, dan ToetsinkomenComponent vullen
             If Bd > 0 Then
                 Select Case Cd_Inkomensvorm
-                    Case E_ivWn3
+                    Case E_ivInkomenUitArbeid
                         ' The ElseIf order sets priority: UWV statement, then labour market scan,
                         ' then employment code 8, then employer statement. Only one proof is added
                         ' per income.
@@ -172,11 +175,11 @@ Partial Public Class Nhg
                         Else
                             _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioWerkgeversverklaring
                         End If
-                    Case E_ivWnBijstand : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
-                    Case E_ivIn3 : If _In_Accountantsverklaring(Anv_Id, Anv_Inkomen) Then _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioAccountantverklaring Else _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioIBStukken
-                    Case E_ivZlfInhoudingOnderneming, E_ivZzp, E_ivVof, E_ivIndGroep, E_ivFranchise, E_ivAanneemovereenkomst, E_ivFreelancer, E_ivOproepkracht : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioInkomensbewijs
-                    Case E_ivOv, E_ivWz, E_ivWia, E_ivWg1, E_ivWw1, E_ivCi, E_ivUva, E_ivWao, E_ivWaoGat : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
-                    Case E_ivKw1, E_ivWu, E_ivPensioen : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUniformPensioenOverzicht
+                    Case E_ivAow : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
+                    Case E_ivWinstUitOnderneming : If _In_Accountantsverklaring(Anv_Id, Anv_Inkomen) Then _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioAccountantverklaring Else _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioIBStukken
+                    Case E_ivOverigeWerkzaamheden, E_ivOntvangenAlimentatie, E_ivOverigeUitkering, E_ivVerhuur, E_ivBeleggingen, E_ivVrijeKolommen, E_ivLijfrenteUitkering, E_ivWachtgeld : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioInkomensbewijs
+                    Case E_ivAnwUitkering, E_ivWwUitkering, E_ivWajong, E_ivRww, E_ivWaz, E_ivWga, E_ivIva, E_ivWaoTijdelijk, E_ivWaoBlijvend : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
+                    Case E_ivNabestaandenpensioenVoorAow, E_ivNabestaandenpensioenNaAow, E_ivPensioenUitkering : _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUniformPensioenOverzicht
                 End Select
             End If
 
@@ -194,6 +197,31 @@ Partial Public Class Nhg
         Next
     End Sub
 
+    ''' <summary>
+    ''' Lowers Bd, the counted income, so that its part Bd_Onderdeel counts only for the lender's
+    ''' Pc_Meetellen, and for at most Pc_MaxMeetellen of the fixed, bare or total income
+    ''' (GetBeperkingInkomen). Example: overtime 500 at 50%, at most 20% of a fixed 2000, counts
+    ''' 250, so Bd drops by 250. Without a limit, or in a month without income, Bd stays.
+    ''' </summary>
+    Private Sub ApplyBeperkingInkomen(ByVal Anv_Id As Byte, ByVal Cd As ENUM_InkomenOnderdeelType, ByVal Anv_Inkomen As Integer, ByVal Mnd As Short, ByRef Bd As Double, ByVal Bd_Onderdeel As Double)
+        Dim beperking As Tarieven.BeperkingInkomenStructure? = _Tarieven.GetBeperkingInkomen(_Cd_Geldgever, _Cd_Arrangement, Cd)
+        If Not beperking.HasValue Or Bd_Onderdeel <= 0 Or Bd <= 0 Then Exit Sub
+
+        With beperking.Value
+            Dim bd_Meetellen As Double = Bd_Onderdeel * .Pc_Meetellen / 100
+            Select Case .Cd_Beperking
+                Case ENUM_BeperkingType.E_btVastInkomen : bd_Meetellen = Min(bd_Meetellen, _Bd_VastInkomen(Anv_Id, Anv_Inkomen) * .Pc_MaxMeetellen / 100)
+                Case ENUM_BeperkingType.E_btKaalInkomen : bd_Meetellen = Min(bd_Meetellen, _Bd_KaalInkomen(Anv_Id, Anv_Inkomen) * .Pc_MaxMeetellen / 100)
+                Case ENUM_BeperkingType.E_btTotaalInkomen : bd_Meetellen = Min(bd_Meetellen, Bd * .Pc_MaxMeetellen / 100)
+            End Select
+            If bd_Meetellen >= Bd_Onderdeel Then Exit Sub
+
+            Bd -= Bd_Onderdeel - bd_Meetellen
+            ' Reported once, in month 1, like the reduced income forms.
+            If Mnd = 1 Then AddMelding("- Bij aanvrager " & Anv_Id & " is " & .Om_InkomenOnderdeel.ToLower & " voor slechts € " & bd_Meetellen.ToString("#,#0") & " per maand meegenomen.", _Om_MeldingInkomenMeetellen)
+        End With
+    End Sub
+
     Private Sub FillPc_InkomenMeetellen(ByRef Pc_InkomenMeetellen(,) As Single, ByRef Om_InkomenMeetellen(,) As String, ByVal Anv_Id As Byte)
 
         For Anv_Inkomen As Integer = 0 To 9 Step 1
@@ -202,118 +230,118 @@ Partial Public Class Nhg
             If _In_Inkomensvorm(Anv_Id, 1, Anv_Inkomen) Then
                 ' Only salaried income looks up its percentage by employment type. All other forms
                 ' pass 0.
-                Om_InkomenMeetellen(1, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWn3, _Cd_Dienstverband(Anv_Id, Anv_Inkomen))
-                Pc_InkomenMeetellen(1, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWn3, _Cd_Dienstverband(Anv_Id, Anv_Inkomen))
+                Om_InkomenMeetellen(1, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivInkomenUitArbeid, _Cd_Dienstverband(Anv_Id, Anv_Inkomen))
+                Pc_InkomenMeetellen(1, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivInkomenUitArbeid, _Cd_Dienstverband(Anv_Id, Anv_Inkomen))
             End If
 
             If _In_Inkomensvorm(Anv_Id, 2, Anv_Inkomen) Then
-                Om_InkomenMeetellen(2, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIn3, 0)
-                Pc_InkomenMeetellen(2, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIn3, 0)
+                Om_InkomenMeetellen(2, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWinstUitOnderneming, 0)
+                Pc_InkomenMeetellen(2, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWinstUitOnderneming, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 3, Anv_Inkomen) Then
-                Om_InkomenMeetellen(3, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivZlfInhoudingOnderneming, 0)
-                Pc_InkomenMeetellen(3, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivZlfInhoudingOnderneming, 0)
+                Om_InkomenMeetellen(3, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOverigeWerkzaamheden, 0)
+                Pc_InkomenMeetellen(3, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOverigeWerkzaamheden, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 4, Anv_Inkomen) Then
-                Om_InkomenMeetellen(4, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivZzp, 0)
-                Pc_InkomenMeetellen(4, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivZzp, 0)
+                Om_InkomenMeetellen(4, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOntvangenAlimentatie, 0)
+                Pc_InkomenMeetellen(4, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOntvangenAlimentatie, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 5, Anv_Inkomen) Then
-                Om_InkomenMeetellen(5, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOv, 0)
-                Pc_InkomenMeetellen(5, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOv, 0)
+                Om_InkomenMeetellen(5, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAnwUitkering, 0)
+                Pc_InkomenMeetellen(5, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAnwUitkering, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 7, Anv_Inkomen) Then
-                Om_InkomenMeetellen(7, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWz, 0)
-                Pc_InkomenMeetellen(7, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWz, 0)
+                Om_InkomenMeetellen(7, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWwUitkering, 0)
+                Pc_InkomenMeetellen(7, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWwUitkering, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 13, Anv_Inkomen) Then
-                Om_InkomenMeetellen(13, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivKw1, 0)
-                Pc_InkomenMeetellen(13, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivKw1, 0)
+                Om_InkomenMeetellen(13, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivNabestaandenpensioenVoorAow, 0)
+                Pc_InkomenMeetellen(13, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivNabestaandenpensioenVoorAow, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 14, Anv_Inkomen) Then
-                Om_InkomenMeetellen(14, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWu, 0)
-                Pc_InkomenMeetellen(14, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWu, 0)
+                Om_InkomenMeetellen(14, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivNabestaandenpensioenNaAow, 0)
+                Pc_InkomenMeetellen(14, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivNabestaandenpensioenNaAow, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 8, Anv_Inkomen) Then
-                Om_InkomenMeetellen(8, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVof, 0)
-                Pc_InkomenMeetellen(8, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVof, 0)
+                Om_InkomenMeetellen(8, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOverigeUitkering, 0)
+                Pc_InkomenMeetellen(8, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOverigeUitkering, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 9, Anv_Inkomen) Then
-                Om_InkomenMeetellen(9, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIndGroep, 0)
-                Pc_InkomenMeetellen(9, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIndGroep, 0)
+                Om_InkomenMeetellen(9, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVerhuur, 0)
+                Pc_InkomenMeetellen(9, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVerhuur, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 10, Anv_Inkomen) Then
-                Om_InkomenMeetellen(10, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivFranchise, 0)
-                Pc_InkomenMeetellen(10, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivFranchise, 0)
+                Om_InkomenMeetellen(10, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivBeleggingen, 0)
+                Pc_InkomenMeetellen(10, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivBeleggingen, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 11, Anv_Inkomen) Then
-                Om_InkomenMeetellen(11, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAanneemovereenkomst, 0)
-                Pc_InkomenMeetellen(11, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAanneemovereenkomst, 0)
+                Om_InkomenMeetellen(11, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVrijeKolommen, 0)
+                Pc_InkomenMeetellen(11, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivVrijeKolommen, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 12, Anv_Inkomen) Then
-                Om_InkomenMeetellen(12, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivFreelancer, 0)
-                Pc_InkomenMeetellen(12, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivFreelancer, 0)
+                Om_InkomenMeetellen(12, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivLijfrenteUitkering, 0)
+                Pc_InkomenMeetellen(12, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivLijfrenteUitkering, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 16, Anv_Inkomen) Then
-                Om_InkomenMeetellen(16, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWnBijstand, 0)
-                Pc_InkomenMeetellen(16, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWnBijstand, 0)
+                Om_InkomenMeetellen(16, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAow, 0)
+                Pc_InkomenMeetellen(16, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivAow, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 15, Anv_Inkomen) Then
-                Om_InkomenMeetellen(15, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWia, 0)
-                Pc_InkomenMeetellen(15, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWia, 0)
+                Om_InkomenMeetellen(15, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWajong, 0)
+                Pc_InkomenMeetellen(15, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWajong, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 17, Anv_Inkomen) Then
-                Om_InkomenMeetellen(17, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOproepkracht, 0)
-                Pc_InkomenMeetellen(17, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivOproepkracht, 0)
+                Om_InkomenMeetellen(17, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWachtgeld, 0)
+                Pc_InkomenMeetellen(17, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWachtgeld, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 18, Anv_Inkomen) Then
-                Om_InkomenMeetellen(18, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWg1, 0)
-                Pc_InkomenMeetellen(18, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWg1, 0)
+                Om_InkomenMeetellen(18, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivRww, 0)
+                Pc_InkomenMeetellen(18, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivRww, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 19, Anv_Inkomen) Then
-                Om_InkomenMeetellen(19, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWw1, 0)
-                Pc_InkomenMeetellen(19, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWw1, 0)
+                Om_InkomenMeetellen(19, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaz, 0)
+                Pc_InkomenMeetellen(19, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaz, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 20, Anv_Inkomen) Then
-                Om_InkomenMeetellen(20, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivCi, 0)
-                Pc_InkomenMeetellen(20, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivCi, 0)
+                Om_InkomenMeetellen(20, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWga, 0)
+                Pc_InkomenMeetellen(20, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWga, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 21, Anv_Inkomen) Then
-                Om_InkomenMeetellen(21, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivUva, 0)
-                Pc_InkomenMeetellen(21, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivUva, 0)
+                Om_InkomenMeetellen(21, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIva, 0)
+                Pc_InkomenMeetellen(21, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivIva, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 22, Anv_Inkomen) Then
-                Om_InkomenMeetellen(22, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWao, 0)
-                Pc_InkomenMeetellen(22, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWao, 0)
+                Om_InkomenMeetellen(22, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoTijdelijk, 0)
+                Pc_InkomenMeetellen(22, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoTijdelijk, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 23, Anv_Inkomen) Then
-                Om_InkomenMeetellen(23, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoGat, 0)
-                Pc_InkomenMeetellen(23, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoGat, 0)
+                Om_InkomenMeetellen(23, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoBlijvend, 0)
+                Pc_InkomenMeetellen(23, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivWaoBlijvend, 0)
             End If
 
             If _In_Inkomensvorm(Anv_Id, 24, Anv_Inkomen) Then
-                Om_InkomenMeetellen(24, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivPensioen, 0)
-                Pc_InkomenMeetellen(24, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivPensioen, 0)
+                Om_InkomenMeetellen(24, Anv_Inkomen) = _Tarieven.GetOm_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivPensioenUitkering, 0)
+                Pc_InkomenMeetellen(24, Anv_Inkomen) = _Tarieven.GetPc_InkomenMeetellen(_Cd_Geldgever, _Cd_Arrangement, E_ivPensioenUitkering, 0)
             End If
 
         Next

@@ -492,8 +492,8 @@ Partial Public Class Nhg
         End If
 
         'SPC: Zelfstandig toetsinkomen (3 jaar -> 1 jaar -> laatste boekjaar) 
-        If (_GhfToetsInfo.Cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.E_CalculateOnLowerAverageYears _
-            Or _GhfToetsInfo.Cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.E_CalculateWithInfoYears) And Eigengeld _
+        If (_GhfToetsInfo.Cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.E_gr3xJaar1_2xJaar2_1xJaar3_div6 _
+            Or _GhfToetsInfo.Cd_GemiddeldResultaat = ENUM_GemiddeldResultaat.E_gr3xJaar1_2xJaar2_1xJaar3_div6_90pc) And Eigengeld _
             And _In_Ghf Then
             ' Lender WF gets no 3-2-1 notice.
             If _Cd_Geldgever <> "WF" Then
@@ -529,8 +529,13 @@ CheckAcceptatienormenExit:
         Return Geldig
     End Function
 
+    ''' <summary>
+    ''' The months over which CalcMaandlastRestschuld spreads the residual debt: the term of the
+    ''' residual-debt part, or 180 in a quick test that gives none. Without residual debt, 0.
+    ''' </summary>
     Public Function CalcAn_Restschuld(Optional ByVal In_Ghf As Boolean = False) As Integer Implements INhg.CalcAn_Restschuld
-        Return 0
+        If _Bd_Restschuld <= 0 Then Return 0
+        Return IIf(_An_RestschuldMnd = 0 And _In_Sneltoets, 180, _An_RestschuldMnd)
     End Function
 
 End Class

@@ -132,7 +132,7 @@ Partial Public Class Nhg
 		'Output	:
 		' *****************************************************
 
-		Return Me._Tarieven.Nhg.GetToegestaneFinLast(Bd_Inkomen, In_Buitenlands, False, In_AOW, pc_Toetsrente)
+		Return Me._Tarieven.Nhg.GetPc_Toegestane_FinLast(Bd_Inkomen, In_Buitenlands, False, In_AOW, pc_Toetsrente)
 	End Function
 
 	Public Function GetWoonquoteConsumptief(ByVal Bd_Inkomen As Double, ByVal In_Buitenlands As Boolean, ByVal In_AOW As Boolean, ByVal pc_Toetsrente As Single) As Single Implements INhg.GetWoonquoteConsumptief
@@ -146,7 +146,7 @@ Partial Public Class Nhg
 		'Output	:
 		' *****************************************************
 
-		Return Me._Tarieven.Nhg.GetToegestaneFinLast(Bd_Inkomen, In_Buitenlands, True, In_AOW, pc_Toetsrente)
+		Return Me._Tarieven.Nhg.GetPc_Toegestane_FinLast(Bd_Inkomen, In_Buitenlands, True, In_AOW, pc_Toetsrente)
 	End Function
 	''' <summary>
 	''' Weighted rate = sum(amount * term * rate) / sum(amount * term), rounded to 3 decimals. For

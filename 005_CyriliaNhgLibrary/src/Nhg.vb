@@ -416,6 +416,17 @@ Partial Public Class Nhg
                                        ByRef bd_FictieveMaandlastBox1 As Double, ByRef bd_WerkelijkeMaandlast As Double, _
                                        ByRef bd_Ruimte As Double) Implements INhg.Get_WerkelijkeMaandlastEnRuimte
 
+        ' As V2, with the capped room of the period.
+        If _WerkelijkeMaandlastEnRuimteList Is Nothing Then Exit Sub
+        If index < 0 Or index > _WerkelijkeMaandlastEnRuimteList.Count - 1 Then Exit Sub
+
+        With _WerkelijkeMaandlastEnRuimteList.Item(index)
+            mnd_Van = .Mnd_Van
+            mnd_TotMet = .Mnd_TotMet
+            bd_FictieveMaandlastBox1 = .Bd_FictieveMaandlastBox1
+            bd_WerkelijkeMaandlast = .Bd_WerkelijkeMaandlast
+            bd_Ruimte = .Bd_Ruimte
+        End With
     End Sub
 
 
@@ -516,6 +527,9 @@ Partial Public Class Nhg
                     .Bd_WerkelijkeMaandlast = first_WerkelijkeMaandlast
                     .Bd_Ruimte = first_WerkelijkeRuimte
                     .Bd_RuimteNietAfgetopt = first_WerkelijkeRuimteNietAfgetopt
+                    ' The fictitious cost and its room, as in Fill_MaandlastEnRuimte, from the first month.
+                    .Bd_FictieveMaandlastBox1 = _Bd_FictieveMaandlast(.Mnd_Van, 0)
+                    .Bd_RuimteFictMaandlast = _Bd_RuimteToegestaneMaandlast(.Mnd_Van)
                 End With
                 _WerkelijkeMaandlastEnRuimteList.Add(WerkelijkeMaandlastEnRuimte)
                 ' The values at the closing month become the start values of the next period.
@@ -559,6 +573,9 @@ Partial Public Class Nhg
         End If
 
         _Bd_VerplichteExtraAflossing = ExtraAflossing
+        ' CheckAcceptatienormen asks for it within the years of the shortest layer above the first.
+        _Bd_Extra_Aflossing = ExtraAflossing
+        _Jr_Extra_Aflossing = Mnd_IndicatieExtraAflossingen \ 12
 
     End Sub
 

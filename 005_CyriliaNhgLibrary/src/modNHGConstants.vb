@@ -59,6 +59,16 @@ Friend Module modNhgConstants
         ''' The first mortgage got 9, after the 4th, so the value does not give the mortgage rank.
         ''' </summary>
         E_tf1eHypotheek = 9
+        ' Purchase of an existing home under its short name. The types below have no code in the
+        ' files of this part; they follow on from 9.
+        E_tfAankoop = 1
+        E_tfVerbouw = 10
+        E_tfHypotheekbedragAanwenden = 11
+        E_tInvestering = 12
+        E_tfOntbrekendVermogen = 13
+        E_tfOverwaarde = 14
+        E_tfOversluitenCondities = 15
+        E_tfOverwaardeNieuw = 16
     End Enum
 
     Public Enum ENUM_HDN_RenteAfspraken

@@ -41,42 +41,42 @@ Partial Public Class Nhg
                 Else
 
 
-                    AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etSalaris, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                    AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringsinstantie, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                    AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivInkomenUitArbeid, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                    AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivAow, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
                     If _In_Inkomenspecificatie(aanvrager) Then
 
                         ' A separate quick test leaves out profit distributions, commission and
                         ' holiday allowance.
                         If Not _In_LosseSneltoets Then
-                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etWinstuitkeringen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etProvisie, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiebijslag, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiegeld, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWinstUitOnderneming, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeUitkering, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                            AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivVerhuur, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
                         End If
 
 
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etToeslagen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etWW, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etBijstand, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIndividueelPensioenOverzicht, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUniformPensioenOverzicht, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etBijverdiensten, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etOverwerk, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVasteProvisie, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOntvangenAlimentatie, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivAnwUitkering, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWwUitkering, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivNabestaandenpensioenVoorAow, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivNabestaandenpensioenNaAow, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivVrijeKolommen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivLijfrenteUitkering, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWachtgeld, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIngehoudenLijfrentes, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiegeld4weken, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIngehouden_minimaal_zicht_pensioen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etNagekomenBeloningTer_beschikkingGesteldeAuto, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWajong, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivBeleggingen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivRww, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaz, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringDoorwerking, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringFonds8020Regeling, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringEigenWoningforfait, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etInvesteringen, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWga, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivIva, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaoTijdelijk, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaoBlijvend, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
-                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etOfferte_en_polis, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
+                        AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivPensioenUitkering, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
 
                     Else
                         _Bd_InkomenGhf(aanvrager, jr) = _Bd_Inkomen(aanvrager, jr)
@@ -165,7 +165,7 @@ Partial Public Class Nhg
                 End If
                 ' A credit with no remaining balance in the first year adds no burden, except the
                 ' GeenLening form, which is always counted.
-                If Bd_RestantHoofdsom(1) <= 0 And cd_kredietvorm <> TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvGeenLening Then Continue For
+                If Bd_RestantHoofdsom(1) <= 0 And cd_kredietvorm <> TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvPrivateLease Then Continue For
                 Dim an_mnd_looptijd As Integer = XmlFunctions.Read_NodeAsInteger(Kredietxml, "an_mnd_looptijd")
                 Dim pc_rente As Double = XmlFunctions.Read_NodeAsDouble(Kredietxml, "pc_rente")
                 Dim Pc_MaandlastStudielening As Single = _Tarieven.Get_Pc_MaandlastStudielening(an_mnd_looptijd)
@@ -179,7 +179,7 @@ Partial Public Class Nhg
                 ' except for the HV override on consumptive and car loans; only Ghf uses the
                 ' lender and arrangement.
                 If _In_Sneltoets Then
-                    If _Cd_Geldgever = "HV" And (cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvConsuptiefkrediet OrElse cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAutoLening) Then
+                    If _Cd_Geldgever = "HV" And (cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAflopendKrediet OrElse cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAutoLening) Then
                         Toetsmethode = TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenReguliereLening
                     Else
                         Toetsmethode = _Tarieven.Get_Toetsmethode("XX", 0, cd_kredietvorm)
@@ -188,14 +188,14 @@ Partial Public Class Nhg
                     If _In_Ghf Then
                         Toetsmethode = _Tarieven.Get_Toetsmethode(_Cd_Geldgever, _Cd_Arrangement, cd_kredietvorm)
                     Else
-                        If _Cd_Geldgever = "HV" And (cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvConsuptiefkrediet OrElse cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAutoLening) Then
+                        If _Cd_Geldgever = "HV" And (cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAflopendKrediet OrElse cd_kredietvorm = TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAutoLening) Then
                             Toetsmethode = TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenReguliereLening
                         Else
                             Toetsmethode = _Tarieven.Get_Toetsmethode("XX", 0, cd_kredietvorm)
                         End If
                     End If
                 End If
-                If _Tarieven.GetNormjaar() >= 2022 And ({TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvConsuptiefkrediet, TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvDoorlopendkrediet}.Contains(cd_kredietvorm)) Then
+                If _Tarieven.GetNormjaar() >= 2022 And ({TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvAflopendKrediet, TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvDoorlopendKrediet}.Contains(cd_kredietvorm)) Then
                     Toetsmethode = TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenReguliereLening
                 End If
 
@@ -206,49 +206,49 @@ Partial Public Class Nhg
                 For jr As Integer = 1 To (_LooptijdJrToets * 12)
                     ' Months where the yearly balance is zero or less add nothing, so a loan that
                     ' ends early stops weighing on later months.
-                    If Bd_RestantHoofdsom(jr_lening) <= 0 And cd_kredietvorm <> TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvGeenLening Then
+                    If Bd_RestantHoofdsom(jr_lening) <= 0 And cd_kredietvorm <> TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvPrivateLease Then
                         Continue For
                     End If
 
                     Dim bd_maandlast_tmp As Double = (0)
                     Select Case Toetsmethode
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenEersteDrie
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tm2PcOKredietsom
                             ' Worked example: a hoofdsom of 10000 gives a test burden of 200 per
                             ' month.
                             bd_maandlast_tmp = (bd_hoofdsom * 0.02)
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenOmlaagIndienAnnuiteitHoog
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmHoogste2PcOKredietsomEnWL
                             bd_maandlast_tmp = (Math.Max(bd_hoofdsom * 0.02, Bd_Maandlast))
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenOmhoogIndienAnnuiteitLaag
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmLaagste2PcOKredietsomEnWL
                             bd_maandlast_tmp = (Math.Min(bd_hoofdsom * 0.02, Bd_Maandlast))
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenOmhoogIndienAnnuiteitAanwezigMaarNietHoogGenoeg
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmWLof2PcOKredietsom
                             If Bd_Maandlast > 0 Then
                                 bd_maandlast_tmp = (Bd_Maandlast)
                             Else
                                 bd_maandlast_tmp = (bd_hoofdsom * 0.02)
                             End If
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmAnnuiteitUitrekenen
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOKredietsomLooptijd
                             ' Berekening ( Bd_HoofdSom / n ) 
                             If an_mnd_looptijd > 0 Then
                                 ' Straight division over the term in months; a term of 0 leaves
                                 ' the burden at 0.
                                 bd_maandlast_tmp = (bd_hoofdsom / an_mnd_looptijd)
                             End If
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenOmhoogIndienAnnuiteitLaagEnAnnuiteitCheckUitvoeren
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmHoogste2PcOKredietsomEnLooptijd
                             bd_maandlast_tmp = bd_hoofdsom * 0.02
                             If an_mnd_looptijd > 0 Then
                                 bd_maandlast_tmp = (Math.Max(bd_maandlast_tmp, bd_hoofdsom / an_mnd_looptijd))
                             End If
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmSTVOnderzoekDePraktijk, TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenReguliereLening
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tm075Of045PcWetStudievoorschot, TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenReguliereLening
                             bd_maandlast_tmp = (bd_hoofdsom * Pc_MaandlastStudielening / 100.0)
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmOntoetsenOmhoogIndienAnnuiteitLaagEnLosAflossing
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmHoogsteWetStudievoorschotEnWL
                             bd_maandlast_tmp = (Math.Max(bd_hoofdsom * Pc_MaandlastStudielening / 100.0, Bd_Maandlast))
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmConverteren
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmBrutoWL
                             bd_maandlast_tmp = (Bd_Maandlast)
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmAow
-                            ' The AOW date is looked up by cd_aanvrager, not by the resolved
-                            ' aanvrager, and compared with the test date plus jr months.
-                            Dim In_AowPensioenleeftijd As Boolean = Not _Dt_AOW(cd_aanvrager) > DateAdd(DateInterval.Month, jr, _Dt_Toets)
-                            Dim pc_hoogsteschijf As Single = _Tarieven.Get_Pc_HoogsteBelastingSchijf(Fetch_Bd_Inkomen(cd_aanvrager, jr) * 12, In_AowPensioenleeftijd)
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmNettoWL
+                            ' The AOW date of the applicant the credit is booked on is compared with
+                            ' the test date plus jr months; before it the active bracket rates apply.
+                            Dim In_AowPensioenleeftijd As Boolean = Not _Dt_AOW(aanvrager) > DateAdd(DateInterval.Month, jr, _Dt_Toets)
+                            Dim pc_hoogsteschijf As Single = _Tarieven.Pc_HoogsteBelastingSchijf(Fetch_Bd_Inkomen(aanvrager, jr) * 12, Not In_AowPensioenleeftijd)
 
                             ' Worked example: Bd_Maandlast 100 and a top bracket of 37 give bd_1 =
                             ' 63; hoofdsom 6000 spread over 24 months is 250, minus 100 gives bd_2
@@ -256,15 +256,15 @@ Partial Public Class Nhg
                             Dim bd_1 As Double = (Bd_Maandlast * ((100 - pc_hoogsteschijf) / 100))
                             Dim bd_2 As Double = (Math.Max(CDbl(bd_hoofdsom / CDbl(2 * 12)) - Bd_Maandlast, 0))
                             bd_maandlast_tmp = (bd_2 + bd_1)
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmLaarKapitaalfunctie
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tm075PcOKredietsom
                             '           4.7 Partiele aflossing eerste hypothecaire lening lager dan 0,75%, dan dient feitelijk gehanteerde partiele aflossing te worden ingevuld met een minimum van 0,75% daarvan
                             bd_maandlast_tmp = (bd_hoofdsom * 0.0075)
                             '           4.6 Door gemeente gegarandeerde lening met verplichte aflossing van 1%
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmGemeentegarantielening
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmHoogste1PcOKredietlimietEnWL
                             ' The lower of 1% of the hoofdsom and the stated monthly amount; 50000
                             ' with a stated 600 gives 500.
                             bd_maandlast_tmp = (Math.Min(bd_hoofdsom * 0.01, Bd_Maandlast))
-                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tmStaatsstudielening
+                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_ToetsmethodeType.E_tm65Pc2PcMaandlastLooptijd
                             ' Worked example: a monthly amount of 100 over 120 months gives 0.013
                             ' * 12000 = 156.
                             bd_maandlast_tmp = (0.013 * (Bd_Maandlast * an_mnd_looptijd))
@@ -334,7 +334,7 @@ Partial Public Class Nhg
                             _Bd_Toetsinkomen(jr) = _Bd_Toetsinkomen(jr) + _Bd_VrijVermogen(aanvrager) * (Math.Min(_GhfToetsInfo.Pc_VermogenMeetellen, _Pc_Toetsrente) / 1200.0F)
                         End If
                     End If
-                    If _GhfToetsInfo.In_AlimentatieAchteraf Then
+                    If _GhfToetsInfo.In_AlimentatieAchteraf And Not InIkgBogus Then
                         _Bd_Toetsinkomen(jr) = (_Bd_Toetsinkomen(jr) - _Bd_MaandlastVerplichtingen(aanvrager, jr))
                     End If
                 Else
@@ -380,7 +380,7 @@ Partial Public Class Nhg
                                 If _Bd_Inkomensvorm(aanvrager, InkomensVorm, InRubriek, jr) > 0 _
                                 Then
                                     Select Case InkomensVorm
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etSalaris
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivInkomenUitArbeid
                                             ' Order of precedence: UWV statement, then labour
                                             ' market scan, then pension employment, then employer
                                             ' statement.
@@ -393,20 +393,20 @@ Partial Public Class Nhg
                                             Else
                                                 _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioWerkgeversverklaring
                                             End If
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringsinstantie
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivAow
                                             _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etWinstuitkeringen
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWinstUitOnderneming
                                             If _In_Accountantsverklaring(aanvrager, InRubriek) Then
                                                 _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioAccountantverklaring
                                             Else
                                                 _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioIBStukken
                                             End If
 
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etProvisie, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etToeslagen, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiebijslag, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiegeld, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVakantiegeld4weken, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etBijverdiensten, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etOverwerk, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etVasteProvisie
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOntvangenAlimentatie, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeUitkering, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivVerhuur, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivBeleggingen, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivVrijeKolommen, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivLijfrenteUitkering, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWachtgeld
                                             _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioInkomensbewijs
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etWW, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etBijstand, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIngehoudenLijfrentes, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIngehouden_minimaal_zicht_pensioen, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etNagekomenBeloningTer_beschikkingGesteldeAuto, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringDoorwerking, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringFonds8020Regeling, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUitkeringEigenWoningforfait, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etInvesteringen
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivAnwUitkering, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWwUitkering, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWajong, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivRww, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaz, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWga, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivIva, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaoTijdelijk, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWaoBlijvend
                                             _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioUitkeringsinstantie
-                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etIndividueelPensioenOverzicht, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etUniformPensioenOverzicht, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_etOfferte_en_polis
+                                        Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivNabestaandenpensioenVoorAow, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivNabestaandenpensioenNaAow, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivPensioenUitkering
                                             _Cd_ToetsinkomenComponenten(aanvrager) = _Cd_ToetsinkomenComponenten(aanvrager) Or ENUM_ToetsinkomenOpties.E_tioUniformPensioenOverzicht
                                     End Select
                                 End If
@@ -433,7 +433,7 @@ Partial Public Class Nhg
         'Zet de lage box om naar een lijst. Elke puntveranderingen in de lijst komt overeen met een veranderende hypotheek
         Fill_LagenToegestaneMaandlast(Bd_ToegestaneMaandlast, LaagList)
         'Totaal aan hypotheek op basis van maximaal toegestane maandlast
-        Bd_MaximaleHypotheek = Bd_MaximaleHypotheek + LaagList.Sum(Function(ItemToegestaneMaandlast) ItemToegestaneMaandlast.Bd_Hypotheek)
+        Bd_MaximaleHypotheek = Bd_MaximaleHypotheek + LaagList.Sum(Function(ItemToegestaneMaandlast) ItemToegestaneMaandlast.Bd_MaximaleHypotheek)
 
 
     End Sub

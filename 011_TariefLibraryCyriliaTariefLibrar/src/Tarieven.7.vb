@@ -111,6 +111,21 @@ Partial Public Class Tarieven
     End Function
 
     ''' <summary>
+    ''' Returns the collateral norm of a lender's arrangement (Tbl_Mij_GhfNormOnderpand): the exact
+    ''' arrangement wins, then the lender's arrangement 0. Nothing when the lender has none.
+    ''' </summary>
+    Public Function GetOnderpandNorm(ByVal cd_Mij As String, ByVal cd_Arrangement As Int16) As OnderpandNormStructure?
+        Dim norm As OnderpandNormStructure? = Nothing
+        For i As Int16 = 1 To _Arrangementen.Length - 1
+            If _Arrangementen(i).Cd_Mij = cd_Mij And _Arrangementen(i).OnderpandNorm.HasValue Then
+                If _Arrangementen(i).Cd_Arrangement = cd_Arrangement Then Return _Arrangementen(i).OnderpandNorm
+                If _Arrangementen(i).Cd_Arrangement = 0 Then norm = _Arrangementen(i).OnderpandNorm
+            End If
+        Next
+        Return norm
+    End Function
+
+    ''' <summary>
     ''' Returns the first norm whose Cd_Mij equals cd_Mij; later duplicates are ignored. Without
     ''' such a norm the "XX" norm is used, and the result is Nothing if that is missing too.
     ''' </summary>
@@ -458,6 +473,14 @@ Public Enum ENUM_BeperkingType
     E_btKaalInkomen = 3
 End Enum
 
+''' <summary>
+''' Employment codes of an income from labour; only the one the NHG library tests is named.
+''' </summary>
+Public Enum ENUM_Cd_Dienstverband
+    E_cdfOnbekend = 0
+    E_cdfPensioen = 8
+End Enum
+
 Public Enum ENUM_GemiddeldResultaat
     E_grOnbekend = 0
     E_gr1xJaar1_1xJaar2_1xJaar3_div3 = 1
@@ -514,6 +537,7 @@ Public Enum ENUM_KredietvormType
     E_kvRestschuldMetNhg = 4
     E_kvRestschuldZonderNhg = 5
     E_kvPrivateLease = 6
+    E_kvAutoLening = 7
 End Enum
 
 ''' <summary>
@@ -554,6 +578,7 @@ Public Enum ENUM_ToetsmethodeType
     E_tmHoogste1PcOKredietlimietEnWL = 13
     E_tm65Pc2PcMaandlastLooptijd = 14
     E_tmHoogsteWetStudievoorschotEnWL = 15
+    E_tmOntoetsenReguliereLening = 16
 End Enum
 
 Public Enum ENUM_WiaUitkeringType
