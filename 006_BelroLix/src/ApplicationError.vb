@@ -217,5 +217,7 @@ Imports System.Runtime.InteropServices
         E_elNietKritiek = 2
         ''' <summary>Informatief</summary>
         E_elInfo = 3
+        ''' <summary>Belangrijk: shown with the info icon and title, logged as information</summary>
+        E_elImportant = 4
     End Enum
 End Class

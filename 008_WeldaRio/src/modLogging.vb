@@ -4,7 +4,7 @@ Imports System.Diagnostics
 ''' Event IDs for LogEvent. Every code lies within 0–65535, the range EventLog.WriteEntry accepts.
 ''' Int16 also caps any new code at 32767.
 ''' </summary>
-Module modLogging
+Public Module modLogging
     Public Const LOGCODE_FOUTREADKLANTCODE As Int16 = 2003
     Public Const LOGCODE_HETUITTEPAKKENBESTANDISNIETAANWEZIG As Int16 = 5001
     Public Const LOGCODE_FOUTBIJUITVOERENPROGAMMA As Int16 = 5002

@@ -31,7 +31,7 @@ Public Class frmKlantcode
     ''' "{0a1b2c3d-0000-0000-0000-000000000000}" matches.
     ''' </summary>
     Public Function CheckGUID(ByVal Value As String) As Boolean
-        Return UCase(Value) Like Replace("{########-####-####-####-############}", "#", "[0-9,A-F]")
+        Return UCase(Value) Like Replace("{########-####-####-####-############}", "#", "[0-9A-F]")
     End Function
 
     Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click

@@ -344,7 +344,7 @@ Public Class frmUpdate
             '#########################################################################################
             With m_ComponentUpdate
                 .ExePath = m_Om_ExecutablePath
-                .SystemDir = m_Om_SystemPath
+                .SystemDir = m_Om_SystemPath & "\"
                 .DataDir = m_Om_DatabasePath
                 .AdviezenDataDir = m_Om_AdviezenDatabasePath
                 .DatabaseProvider = m_Om_AdviezenDatabaseProvider
@@ -1194,7 +1194,7 @@ Public Class frmUpdate
             xmlRoot.AppendChild(xmlElm)
 
             xmlElm = m_DocUpdate.CreateElement("datum")
-            Call AppendNode(m_DocUpdate, xmlElm, "dag", CStr(Day(Now())))
+            Call AppendNode(m_DocUpdate, xmlElm, "dag", CStr(DateAndTime.Day(Now())))
             Call AppendNode(m_DocUpdate, xmlElm, "maand", CStr(Month(Now())))
             Call AppendNode(m_DocUpdate, xmlElm, "jaar", CStr(Year(Now())))
             xmlRoot.AppendChild(xmlElm)

@@ -270,7 +270,7 @@ Public Class modComponentUpdate
                                     strVersDate = FileDateTime(Folder & strDir)
                                     strVersArray(0) = Year(strVersDate)
                                     strVersArray(1) = Format(Month(strVersDate), "0#")
-                                    strVersArray(2) = Format(Day(strVersDate), "0#")
+                                    strVersArray(2) = Format(DateAndTime.Day(strVersDate), "0#")
                                     strVersArray(3) = Format(Hour(strVersDate), "0#") & Format(Minute(strVersDate), "0#")
                                 Else
                                     ' Split versionstring into version array
@@ -292,7 +292,7 @@ Public Class modComponentUpdate
                                     strVersDate = FileDateTime(Folder & strDir)
                                     strVersArray(0) = Year(strVersDate)
                                     strVersArray(1) = Format(Month(strVersDate), "0#")
-                                    strVersArray(2) = Format(Day(strVersDate), "0#")
+                                    strVersArray(2) = Format(DateAndTime.Day(strVersDate), "0#")
                                     strVersArray(3) = Format(Hour(strVersDate), "0#") & Format(Minute(strVersDate), "0#")
                                 Else
                                     ' Split versionstring into version array
