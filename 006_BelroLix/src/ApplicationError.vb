@@ -152,6 +152,7 @@ Imports System.Runtime.InteropServices
         objError.AppError = Me
         ' ShowDialog is modal, so this call returns only after the dialog closes.
         objError.ShowDialog()
+        objError.Dispose()
 
     End Sub
 

@@ -79,6 +79,7 @@ Friend Class frmError
         ' Set this before ShowDialog, because the stack form reads it on Load.
         objAppErrorStack.AppError = m_Error
         objAppErrorStack.ShowDialog()
+        objAppErrorStack.Dispose()
 
     End Sub
     Private Sub frmError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

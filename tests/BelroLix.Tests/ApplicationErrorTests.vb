@@ -55,10 +55,11 @@ Public Class ApplicationErrorTests
     <Fact>
     Public Sub Details_ShowTheErrorAndItsStack()
         Dim appError = CaughtError(ApplicationError.ErrorLevelType.E_elNietKritiek)
-        Dim details = "", stack = "", detailsShown = False
+        Dim details = "", stack = "", detailsShown = False, forms As New List(Of Form)
 
         RunWithDialogs(AddressOf appError.ShowError,
             Sub(form)
+                forms.Add(form)
                 Click(form, "cmdDetails")
                 detailsShown = form.Controls("lblDetails").Visible AndAlso form.Controls("cmdShowStack").Visible
                 details = form.Controls("lblDetails").Text
@@ -66,6 +67,7 @@ Public Class ApplicationErrorTests
                 Click(form, "cmdOk")
             End Sub,
             Sub(stackForm)
+                forms.Add(stackForm)
                 stack = stackForm.Controls("txtErrorstack").Text
                 stackForm.Close()
             End Sub)
@@ -75,6 +77,9 @@ Public Class ApplicationErrorTests
                      "Omschrijving: " & appError.Om_Omschrijving & vbNewLine & "Nummer: 53" & vbNewLine, details)
         Assert.Contains("ReadAllText", stack)
         Assert.Equal(appError.ExceptionInfo.StackTrace, stack)
+        ' Both dialogs are disposed once closed: left to the finalizer, the stack form's Dispose lays out its owner's
+        ' already finalized controls and ends the process.
+        Assert.All(forms, Sub(f) Assert.True(f.IsDisposed))
     End Sub
 
     <Fact>
