@@ -1,29 +1,14 @@
 Imports Cyrilia.RenteLibrary
 Imports Mono.Data.Sqlite
 
-' Each test builds a rate box with the tables that WeldaRio's RenteInserter writes, for two lenders:
-' AB by market-value class (without NHG 0-60, 60-80, 80-90, 90-open; with NHG one open class) and DL
-' by execution percentage, and calls Rentebox as its COM client does.
+' Each test makes a rate box from the shipped Rentebox.sql (lender AB by market-value class: without NHG
+' 0-60, 60-80, 80-90, 90-open; with NHG one open class) plus the same tables for DL, rated by execution
+' percentage, and calls Rentebox as its COM client does.
 Public Class RenteboxTests
     Implements IDisposable
 
-    Private Const Tables As String =
-        "CREATE TABLE Arrangementen_M (Arr_Cd_Arrangement INTEGER, Arr_Om_Arrangement STRING(50), Arr_Dt_Ingang DATE);" &
-        "CREATE TABLE Hypotheken_M (Hyp_Cd_Arrangement INTEGER, Hyp_Cd_Hypvorm INTEGER, Hyp_Om_Hypotheek STRING(100), Hyp_Cd_Aflosvorm INTEGER);" &
-        "CREATE TABLE Rentesoorten_M (Srt_Cd_Rentevorm INTEGER, Srt_Cd_Rente INTEGER, Srt_Om_Rente STRING(50), Srt_Cd_Rentesoort INTEGER, Srt_Cd_RenteMij STRING(6));" &
-        "CREATE TABLE Rente_M (Ren_Cd_Arrangement INTEGER, Ren_Cd_HypVorm INTEGER, Ren_Cd_Soort BYTE, Ren_Cd_Rentevorm INTEGER, Ren_Cd_Bouwtype INTEGER, " &
-        "Ren_An_Vast INTEGER, Ren_An_Bedenk INTEGER, Ren_Pc_Bandbreedte SINGLE, Ren_Pc_MinExecutie SINGLE, Ren_Pc_MaxExecutie SINGLE, Ren_In_Marktwaarde YESNO, " &
-        "Ren_Pc_MwVanaf SINGLE, Ren_Pc_MwTotMet SINGLE, Ren_In_NHG YESNO, Ren_Pc_Bovenmarge SINGLE, Ren_Pc_Ondermarge SINGLE, Ren_Pc SINGLE);"
-
-    ' Rente columns: arrangement, mortgage form, rate kind, rate form, building type, fixed and
-    ' reflection months, bandwidth, execution from/to, by market value, market value from/to, NHG,
-    ' upper and lower margin, rate.
+    ' DL's rows; the Rente columns are those of Rentebox.sql.
     Private Const Rows As String =
-        "INSERT INTO Arrangementen_AB VALUES (1, 'Standaard', '2024-03-15');" &
-        "INSERT INTO Hypotheken_AB VALUES (1, 10, 'Annuiteit', 2);" &
-        "INSERT INTO Rentesoorten_AB VALUES (1, 1, 'Rentevast', 1, 'RV'), (1, 2, 'Variabel', 3, 'VAR');" &
-        "INSERT INTO Rente_AB VALUES (1,10,1,1,0,120,0,0,0,0,TRUE,0,60,FALSE,0.1,0.05,3.2), (1,10,1,1,0,120,0,0,0,0,TRUE,60,80,FALSE,0.1,0.05,3.35), " &
-        "(1,10,1,1,0,120,0,0,0,0,TRUE,80,90,FALSE,0.1,0.05,3.5), (1,10,1,1,0,120,0,0,0,0,TRUE,90,0,FALSE,0.1,0.05,3.8), (1,10,1,1,0,120,0,0,0,0,TRUE,0,0,TRUE,0.1,0.05,3);" &
         "INSERT INTO Arrangementen_DL VALUES (3, 'Basis', '2023-01-01');" &
         "INSERT INTO Hypotheken_DL VALUES (3, 20, 'Lineair', 3);" &
         "INSERT INTO Rentesoorten_DL VALUES (2, 1, 'Rentevast', 1, 'R10'), (2, 2, 'Variabel', 3, 'V'), (2, 4, 'Overbrugging', 0, 'O');" &
@@ -34,9 +19,10 @@ Public Class RenteboxTests
     Private ReadOnly Rentebox As IRentebox
 
     Public Sub New()
+        Dim script = IO.File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Rentebox.sql"))
         Using connection As New SqliteConnection("Data Source=" & File)
             connection.Open()
-            Using command As New SqliteCommand(Tables.Replace("_M ", "_AB ") & Tables.Replace("_M ", "_DL ") & Rows, connection)
+            Using command As New SqliteCommand(script & script.Remove(script.IndexOf("INSERT")).Replace("_AB", "_DL") & Rows, connection)
                 command.ExecuteNonQuery()
             End Using
         End Using
