@@ -13,7 +13,7 @@ namespace DynamicsLibrary.Utils
             request.AddHeader("cache-control", "no-cache");
             request.AddHeader("content-type", "application/json");
             request.AddHeader("OData-Version", "4.0");
-            request.AddHeader("Authorization", token.Access_token);
+            request.AddHeader("Authorization", "Bearer " + token.Access_token);
             return request;
         }
     }
