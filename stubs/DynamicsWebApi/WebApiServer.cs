@@ -1,8 +1,8 @@
 // Stand-in for the Dynamics Web API ({resource}api/data/v8.2/{set}/?…) that DynamicsLibrary reads.
 // Serves the entity sets of a JSON data file (contacts, opportunities, tpo_koppelingstabelpartnerses,
 // tpo_childrens, …: each an array of records) and evaluates $filter (startswith, eq, and, or, parentheses,
-// Microsoft.Dynamics.CRM.On), $orderby and $select, answering {"value":[…]}. Only tokens that
-// DynamicsSignIn issued for this resource are accepted.
+// Microsoft.Dynamics.CRM.On), $orderby and $select, answering {"value":[…]}. Only bearer tokens
+// ("Authorization: Bearer …") that DynamicsSignIn issued for this resource are accepted.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -43,7 +43,7 @@ namespace DynamicsWebApi
             if (at < 0) return (404, Error("Resource not found for the segment '" + path + "'."));
             var resource = request.Url.GetLeftPart(UriPartial.Authority) + path.Substring(0, at + 1);
             var token = request.Headers["Authorization"] ?? "";
-            if (!SignInServer.IsIssued(token.StartsWith("Bearer ") ? token.Substring(7) : token, resource))
+            if (!token.StartsWith("Bearer ") || !SignInServer.IsIssued(token.Substring(7), resource))
                 return (401, Error("The access token is missing or was not issued for " + resource));
             var set = path.Substring(at + Api.Length).TrimEnd('/');
             if (request.HttpMethod != "GET" || !data.TryGetValue(set, out var records))
