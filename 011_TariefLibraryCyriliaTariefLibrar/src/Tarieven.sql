@@ -1,5 +1,5 @@
 -- Tarieven.mdb: every table and column that TariefLibrary.Tarieven reads (ReadFromDatabase and the
--- live lookups of Tarieven.5.vb), with the plain rows of one fiscal year (2024) and one NHG/GHF norm
+-- live lookups of Tarieven.Lookups.vb), with the plain rows of one fiscal year (2024) and one NHG/GHF norm
 -- period (2024, month 1). Under the OleDb stand-in (stubs/OleDb) the database is a SQLite file:
 --   sqlite3 Tarieven.mdb < Tarieven.sql
 -- Types are Jet's, so the stand-in hands SINGLE, BYTE, SHORT and INTEGER back as Jet does; dates are text.
