@@ -33,10 +33,7 @@ namespace DynamicsLibrary
 
         public string GetContacts(string achternaam = "", string voorletters = "", string voornaam = "", string geboortedatum = "", string postcode = "")
         {
-            var lastname = achternaam;
-            var initials = voorletters;
-            var firstname = voornaam;
-            var filter = GetFilter.Execute(lastname, initials, firstname, string.IsNullOrWhiteSpace(geboortedatum) ? DateTime.MinValue : DateTime.Parse(geboortedatum), postcode);
+            var filter = GetFilter.Execute(achternaam, voorletters, voornaam, string.IsNullOrWhiteSpace(geboortedatum) ? DateTime.MinValue : DateTime.Parse(geboortedatum), postcode);
 
             var select = "contactid,lastname,middlename,tpo_initials,birthdate,_tpo_partnerid_value,_tpo_partnerlinkid_value";
             var contacts = Queries.GetContacts.Execute(_token, select, filter, OrderBy).Value;
@@ -70,8 +67,7 @@ namespace DynamicsLibrary
                 }
                 output.Contacts.Add(item);
             }
-            var result = Serialization.SerializeToXml(output);
-            return result;
+            return Serialization.SerializeToXml(output);
         }
 
         public string GetContactDetails(string contactId)
@@ -102,8 +98,7 @@ namespace DynamicsLibrary
                     }
                 }
             }
-            var xml = Serialization.SerializeToXml(output);
-            return xml;
+            return Serialization.SerializeToXml(output);
         }
     }
 }

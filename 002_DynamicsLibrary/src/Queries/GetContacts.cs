@@ -14,8 +14,7 @@ namespace DynamicsLibrary.Queries
             var response = client.Execute(request);
             var content = response.Content;
             var jss = new JavaScriptSerializer();
-            var result = jss.Deserialize<GetContactsResult>(content);
-            return result;
+            return jss.Deserialize<GetContactsResult>(content);
         }
     }
 }

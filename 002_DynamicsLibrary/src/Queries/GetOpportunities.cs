@@ -14,8 +14,7 @@ namespace DynamicsLibrary.Queries
             var response = client.Execute(request);
             var content = response.Content;
             var serializer = new JavaScriptSerializer();
-            var result = serializer.Deserialize<GetOpportunitiesResult>(content);
-            return result;
+            return serializer.Deserialize<GetOpportunitiesResult>(content);
         }
 
         public static string Execute(Models.Token token, string contactid)

@@ -13,8 +13,7 @@ namespace DynamicsLibrary.Queries
             var response = client.Execute(request);
             var content = response.Content;
             var jss = new JavaScriptSerializer();
-            var result = jss.Deserialize<GetPartnerIdResult>(content);
-            return result;
+            return jss.Deserialize<GetPartnerIdResult>(content);
         }
     }
 }

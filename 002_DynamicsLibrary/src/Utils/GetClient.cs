@@ -16,8 +16,7 @@ namespace DynamicsLibrary.Utils
         {
             var queryString = GetQueryString(select, filter, orderBy, expand);
             var url = _serviceRoot + table + "/" + queryString;
-            var client = new RestClient(url);
-            return client;
+            return new RestClient(url);
         }
 
         private static string GetQueryString(string select = "", string filter = "", string orderBy = "", string expand = "")
@@ -29,11 +28,9 @@ namespace DynamicsLibrary.Utils
             if (expand != "") query["$expand"] = expand;
             if (orderBy != "") query["$orderby"] = orderBy;
 
-            var queryString = query.Keys.Count > 0
+            return query.Keys.Count > 0
                 ? "?" + query
                 : "";
-
-            return queryString;
         }
     }
 }

@@ -24,11 +24,8 @@ namespace DynamicsLibrary.Utils
             var response = client.Execute(request);
             if (!response.IsSuccessful) throw new System.Exception(response.ErrorMessage ?? response.Content);
 
-            var reponse = response.Content;
-
             var jss = new System.Web.Script.Serialization.JavaScriptSerializer();
-            var token = jss.Deserialize<Token>(reponse);
-            return token;
+            return jss.Deserialize<Token>(response.Content);
         }
 
         private static NameValueCollection GetOAuthQuery(string resource, string username, string password, string client_id, string grant_type, string client_secret)

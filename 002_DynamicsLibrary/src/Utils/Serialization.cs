@@ -12,8 +12,7 @@ namespace DynamicsLibrary.Utils
             var sw = new StringWriter(builder);
             var xmlSerializer = new XmlSerializer(typeof(T));
             xmlSerializer.Serialize(sw, obj);
-            var xml = builder.ToString();
-            return xml;
+            return builder.ToString();
         }
     }
 }
