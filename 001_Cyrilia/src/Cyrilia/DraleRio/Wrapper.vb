@@ -424,14 +424,14 @@ Public Class Wrapper : Implements IWrapper
             ' The download runs only after the file service reports success; otherwise om_Errors
             ' already holds its message.
             If Succes = True Then
-                Dim File As New WebClient
+                Dim client As New WebClient
                 Dim myXmlDocument As New XmlDocument()
 
                 myXmlDocument.LoadXml(om_ResultaatXml)
 
                 ' The root here is the Content element copied by ProcessResult, and its inner
                 ' markup is taken as the download URL.
-                File.DownloadFile(New System.Uri(myXmlDocument.DocumentElement.InnerXml), om_Doelmap & "\" & om_DocumentId & ".zip")
+                client.DownloadFile(New System.Uri(myXmlDocument.DocumentElement.InnerXml), om_Doelmap & "\" & om_DocumentId & ".zip")
             End If
 
             Return Succes
