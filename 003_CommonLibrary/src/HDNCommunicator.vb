@@ -312,7 +312,7 @@ Public Class HDNCommunicator
 	''' <summary>Ontvangt bestanden van de inbox.</summary>
 	Public Function WeslyHDNReceiveFrom(ByRef errorObject As ErrorClass, ByVal bronNode As Long, ByVal bestandnaam As String, ByRef aantalBerichten As Long) As Boolean Implements IHDNCommunicator.WeslyHDNReceiveFrom
 		Try
-			errorObject.Number = CType(hdnReceiveFrom(bronNode, bestandnaam, aantalBerichten), Integer)
+			errorObject.Number = hdnReceiveFrom(bronNode, bestandnaam, aantalBerichten)
 			errorObject.Description = Me.GetMessage(errorObject.Number, FunctionName.HDNReceiveFrom)
 			Return (errorObject.Number = 0)
 		Catch exc As System.Exception

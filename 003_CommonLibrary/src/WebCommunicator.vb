@@ -68,7 +68,7 @@ Imports System.Xml
 
 
     Public Function Send(ByRef errorObject As ErrorClass) As Boolean Implements IWebCommunicator.Send
-        Dim myProxy As New System.Net.WebProxy()
+        Dim myProxy As System.Net.WebProxy
         Dim myCredentials As New System.Net.NetworkCredential()
         Dim proxySet As Boolean = False
         '-- heeft Welrivia een proxy ingesteld voor email
@@ -100,12 +100,9 @@ Imports System.Xml
                         myCredentials.Password = CStr(Registry.GetValue(Registry.LocalMachine.ToString + "\Software\Welrivia", "ProxyPassword", ""))
                     End If
 
-                    myProxy = New System.Net.WebProxy
                     myProxy = System.Net.WebProxy.GetDefaultProxy()
                     myProxy.Credentials = myCredentials
                     myHttp.Proxy = myProxy
-
-                    myHttp.Proxy.Credentials = myCredentials
                 End If
             End If
 
