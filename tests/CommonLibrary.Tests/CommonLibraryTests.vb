@@ -38,17 +38,17 @@ Public Class CommonLibraryTests
 
     <Fact>
     Public Sub IsWeslyAvailable_ClientReadyOnceServiceRuns()
-        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, 0))
+        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, CommonLibrary.IHDNCommunicator.ServiceStatus.ServiceStart))
         Assert.True(Hdn.IsWeslyAvailable(ErrorObject))
     End Sub
 
     <Fact>
     Public Sub ServiceState_StartsAndStops()
         Dim state As String = ""
-        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, 0))
+        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, CommonLibrary.IHDNCommunicator.ServiceStatus.ServiceStart))
         Assert.True(Hdn.GetWeslyServiceState(ErrorObject, state))
         Assert.Equal("Running", state)
-        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, 1))
+        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, CommonLibrary.IHDNCommunicator.ServiceStatus.ServiceStop))
         Assert.True(Hdn.GetWeslyServiceState(ErrorObject, state))
         Assert.Equal("Stopped", state)
     End Sub
@@ -135,7 +135,7 @@ Public Class CommonLibraryTests
     <Fact>
     Public Sub IsWeslyAvailable_CertificateExpired()
         WriteSettings(-3)
-        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, 0))
+        Assert.True(Hdn.SetWeslyServiceState(ErrorObject, CommonLibrary.IHDNCommunicator.ServiceStatus.ServiceStart))
         Assert.False(Hdn.IsWeslyAvailable(ErrorObject))
         Assert.Equal(&H80040005, CInt(ErrorObject.Number))
     End Sub

@@ -61,7 +61,7 @@ Public Class WrapperTests
         Dim id = Send(), statussen As String = ""
         Assert.True(Wrapper.GetStatussen("<uitnodigingen><id>" & id & "</id></uitnodigingen>", statussen, Errors), Errors)
         Assert.Equal("<resultaat><uitnodiging id=""" & id & """ status=""1"" /></resultaat>", statussen)
-        Assert.True(Wrapper.SetStatus(id, 4, Errors), Errors)
+        Assert.True(Wrapper.SetStatus(id, Cyrilia.DraleRio.ENUM_StatusUitnodiging.E_stuGeimporteerd, Errors), Errors)
         Assert.True(Wrapper.GetStatussen("<uitnodigingen />", statussen, Errors), Errors)
         Assert.Contains("status=""4""", statussen)
         Assert.True(Wrapper.RemoveUitnodiging(id, Errors), Errors)
