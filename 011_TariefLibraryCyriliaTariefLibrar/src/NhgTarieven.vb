@@ -368,16 +368,16 @@ Imports System.Runtime.InteropServices
         ' against whole amounts.
         bd_Inkomen = Math.Round(Math.Max(bd_Inkomen, 0))
 
-        Dim [In] As Boolean = in_Buitenlands Or in_Consumptief
+        Dim in_BuitenlandsOfConsumptief As Boolean = in_Buitenlands Or in_Consumptief
         ' If _FinLastBox3 is set, _FinLastBox365 must also be set, because the 65+ branch below
         ' uses it without checking it.
-        Dim In2 As Boolean = (Not _FinLastBox3 Is Nothing)
+        Dim in_Box3Geladen As Boolean = (Not _FinLastBox3 Is Nothing)
 
-        If in_65 And [In] And In2 Then
+        If in_65 And in_BuitenlandsOfConsumptief And in_Box3Geladen Then
             bd_FinLast = _FinLastBox365
         ElseIf in_65 Then
             bd_FinLast = _FinLast65
-        ElseIf [In] And In2 Then
+        ElseIf in_BuitenlandsOfConsumptief And in_Box3Geladen Then
             bd_FinLast = _FinLastBox3
         Else
             bd_FinLast = _FinLast
@@ -411,7 +411,7 @@ Imports System.Runtime.InteropServices
 
         ' When no Box3 tables are loaded, foreign or consumer cases get a reduction instead. For
         ' example, at a rate of 4 the percentage drops by 1.6 × 4 + 0.1 = 6.5.
-        If Not In2 Then
+        If Not in_Box3Geladen Then
             If in_Buitenlands Or in_Consumptief Then pc_Resultaat = pc_Resultaat - (1.6 * pc_Rente) - 0.1
         End If
 

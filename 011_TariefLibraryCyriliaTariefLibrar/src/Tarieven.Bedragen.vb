@@ -119,13 +119,13 @@ Partial Public Class Tarieven
     ReadOnly Property Bd_Huurwaarde(ByVal bd_WOZ As Double) As Double Implements ITarieven.Bd_Huurwaarde
         Get
             Dim index As Integer
-            Dim LCase As Boolean
+            Dim in_Gevonden As Boolean
 
             index = UBound(_Huurwaarde)
             Bd_Huurwaarde = 0
-            LCase = 0
+            in_Gevonden = False
 
-            Do Until index < LBound(_Huurwaarde) Or LCase
+            Do Until index < LBound(_Huurwaarde) Or in_Gevonden
                 If bd_WOZ > _Huurwaarde(index).Bd_VanAf Then
                     ' A positive Bd_Max acts as a fixed sum: the percentage then applies only to
                     ' the part above Bd_VanAf. Otherwise the percentage applies to the whole WOZ
@@ -136,7 +136,7 @@ Partial Public Class Tarieven
                         Bd_Huurwaarde = bd_WOZ * _Huurwaarde(index).Pc / 100
                     End If
 
-                    LCase = True
+                    in_Gevonden = True
                 Else
                     index -= 1
                 End If

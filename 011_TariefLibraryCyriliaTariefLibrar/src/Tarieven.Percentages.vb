@@ -647,7 +647,7 @@ Partial Public Class Tarieven
         Dim lg_LoopRegel As Int16
         Dim lg_LoopInkomen As Int16
         Dim pc_Meetellen As Single = 100.0#
-        Dim in_DoorgaanMetZoeken As Boolean = False
+        Dim in_StoppenMetZoeken As Boolean = False
 
         ' Index 0 of the arrangement table and of each sub-table is skipped; data starts at 1.
         For lg_LoopRegel = 1 To _Arrangementen.Length - 1
@@ -664,12 +664,12 @@ Partial Public Class Tarieven
                             ' lender row overrides it and a later "XX" row replaces it. The
                             ' first hit on a lender row ends the search, so table order
                             ' decides which row wins.
-                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_DoorgaanMetZoeken = True
+                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_StoppenMetZoeken = True
                             Exit For
                         End If
                     Next
                     ' This leaves the outer loop; the Exit For above only ends the inner one.
-                    If in_DoorgaanMetZoeken = True Then Exit For
+                    If in_StoppenMetZoeken = True Then Exit For
                 End If
             End If
         Next
@@ -685,7 +685,7 @@ Partial Public Class Tarieven
         Dim lg_LoopRegel As Int16
         Dim lg_LoopInkomen As Int16
         Dim om_InkomenMeetellen As String = ""
-        Dim in_DoorgaanMetZoeken As Boolean = False
+        Dim in_StoppenMetZoeken As Boolean = False
 
         For lg_LoopRegel = 1 To _Arrangementen.Length - 1
             If _Arrangementen(lg_LoopRegel).Cd_Mij = "XX" Or (_Arrangementen(lg_LoopRegel).Cd_Mij = cd_Mij And (_Arrangementen(lg_LoopRegel).Cd_Arrangement = cd_Arrangement Or _Arrangementen(lg_LoopRegel).Cd_Arrangement = 0)) Then
@@ -693,11 +693,11 @@ Partial Public Class Tarieven
                     For lg_LoopInkomen = 1 To _Arrangementen(lg_LoopRegel).ToetsinkomenMeetellen.Length - 1
                         If _Arrangementen(lg_LoopRegel).ToetsinkomenMeetellen(lg_LoopInkomen).Cd_Inkomensvorm = cd_Inkomensvorm And _Arrangementen(lg_LoopRegel).ToetsinkomenMeetellen(lg_LoopInkomen).Cd_InkomenSpec = cd_InkomenSpec Then
                             om_InkomenMeetellen = _Arrangementen(lg_LoopRegel).ToetsinkomenMeetellen(lg_LoopInkomen).Om_Inkomensvorm
-                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_DoorgaanMetZoeken = True
+                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_StoppenMetZoeken = True
                             Exit For
                         End If
                     Next
-                    If in_DoorgaanMetZoeken = True Then Exit For
+                    If in_StoppenMetZoeken = True Then Exit For
                 End If
             End If
         Next
@@ -711,22 +711,22 @@ Partial Public Class Tarieven
     ''' </summary>
     Public Function Get_Toetsmethode(ByVal cd_Mij As String, ByVal cd_Arrangement As Int16, ByVal cd_Kredietvorm As ENUM_KredietvormType) As ENUM_ToetsmethodeType Implements ITarieven.Get_Toetsmethode
         Dim lg_LoopRegel As Int16
-        Dim lg_LoopInkomen As Int16
+        Dim lg_LoopToets As Int16
         Dim lg_Toetsmethode As ENUM_ToetsmethodeType = ENUM_ToetsmethodeType.E_tmOnbekend
-        Dim in_DoorgaanMetZoeken As Boolean = False
+        Dim in_StoppenMetZoeken As Boolean = False
 
         For lg_LoopRegel = 1 To _Arrangementen.Length - 1
             If _Arrangementen(lg_LoopRegel).Cd_Mij = "XX" Or (_Arrangementen(lg_LoopRegel).Cd_Mij = cd_Mij And (_Arrangementen(lg_LoopRegel).Cd_Arrangement = cd_Arrangement Or _Arrangementen(lg_LoopRegel).Cd_Arrangement = 0)) Then
                 ' Rows without credit-test settings are passed over and do not end the search.
                 If Not _Arrangementen(lg_LoopRegel).Krediettoetsing Is Nothing Then
-                    For lg_LoopInkomen = 1 To _Arrangementen(lg_LoopRegel).Krediettoetsing.Length - 1
-                        If _Arrangementen(lg_LoopRegel).Krediettoetsing(lg_LoopInkomen).Cd_Kredietvorm = cd_Kredietvorm Then
-                            lg_Toetsmethode = _Arrangementen(lg_LoopRegel).Krediettoetsing(lg_LoopInkomen).Cd_Toetsmethode
-                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_DoorgaanMetZoeken = True
+                    For lg_LoopToets = 1 To _Arrangementen(lg_LoopRegel).Krediettoetsing.Length - 1
+                        If _Arrangementen(lg_LoopRegel).Krediettoetsing(lg_LoopToets).Cd_Kredietvorm = cd_Kredietvorm Then
+                            lg_Toetsmethode = _Arrangementen(lg_LoopRegel).Krediettoetsing(lg_LoopToets).Cd_Toetsmethode
+                            If _Arrangementen(lg_LoopRegel).Cd_Mij <> "XX" Then in_StoppenMetZoeken = True
                             Exit For
                         End If
                     Next
-                    If in_DoorgaanMetZoeken = True Then Exit For
+                    If in_StoppenMetZoeken = True Then Exit For
                 End If
             End If
         Next

@@ -546,7 +546,7 @@ Partial Public Class Tarieven
                 Else
                     bd_belasting = _BelastingschijfBox2(schijf).Bd_Tot
                 End If
-                bd_belasting = CDbl(Math.Max(bd_belasting - _BelastingschijfBox2(schijf).Bd_Van, 0))
+                bd_belasting = Math.Max(bd_belasting - _BelastingschijfBox2(schijf).Bd_Van, 0)
             End If
             Return bd_belasting
 
@@ -567,7 +567,7 @@ Partial Public Class Tarieven
                 Else
                     bd_belasting = _Belastingschijf(schijf).Bd_Tot
                 End If
-                bd_belasting = CDbl(Math.Max(bd_belasting - _Belastingschijf(schijf).Bd_Van, 0))
+                bd_belasting = Math.Max(bd_belasting - _Belastingschijf(schijf).Bd_Van, 0)
             End If
             Return bd_belasting
         End Get
