@@ -117,7 +117,7 @@ Public Class frmCopy
 
             ' UpdateStatus marks progress stages in the registry: 20 at start, 25 after copying
             ' and 50 after the post-copy actions.
-            Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(20))
+            Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(ENUM_UpdateStatus.E_usCopyStart))
 
             ' This must run before the advice database paths are read below, because it may create
             ' the current-user values they depend on.
@@ -302,7 +302,7 @@ Public Class frmCopy
                     In_WelriviaMainIsRunning = (allProcesses.Length > 0)
                 End If
             Catch ex As Exception
-                modCopy.OutputMelding("Procedure Shutdown Briralia niet geslaagd. Reden: " & ex.Message, m_In_Silence, 9992, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                modCopy.OutputMelding("Procedure Shutdown Briralia niet geslaagd. Reden: " & ex.Message, m_In_Silence, LOGCODE_FOUTSHUTDOWNBRIRALIA, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             m_In_RapportOpen = Check_OpenRapport(WelriviaRootDir)
@@ -410,7 +410,7 @@ Public Class frmCopy
 
             If m_In_Afbreken Then
                 Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "DownloadComplete", "True")
-                LogEvent(EventLogEntryType.Information, "Het installeren van updates is afgebroken.", 8108)
+                LogEvent(EventLogEntryType.Information, "Het installeren van updates is afgebroken.", LOGCODE_INSTALLERENAFGEBROKEN)
                 ' Close followed by End terminates the process at once, so nothing after this
                 ' block runs. DownloadComplete is left at "True" here, while a completed run sets
                 ' it to "False" in ActionsAfterCopy.
@@ -487,7 +487,7 @@ Public Class frmCopy
                 m_BriraliaFilesToRegister = BriraliaFiles.Get_BriraliaFilesToRegister(WelriviaRootDir & "\bin")
                 m_BriraliaFilesToRegisterWithoutPrefix = BriraliaFiles.Get_BriraliaFilesWithoutPrefix(WelriviaRootDir & "\bin")
 
-                Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(25))
+                Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(ENUM_UpdateStatus.E_usCopyDone))
 
                 If m_In_RegisterAll Then
                     ActionsAfterCopy(WelriviaRootDir, WelriviaRootDir, Om_Melding)
@@ -495,23 +495,23 @@ Public Class frmCopy
                     Call ActionsAfterCopy(Om_DownloadSourceDir, Om_WelriviaRootDir, Om_Melding)
                 End If
 
-                Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(50))
+                Microsoft.Win32.Registry.SetValue(Microsoft.Win32.Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(ENUM_UpdateStatus.E_usUpdateReady))
 
                 ' Om_Melding collects errors that did not stop the run, and a non-empty text turns
                 ' the final log entry into a warning.
                 If Om_Melding <> "" Then
                     LogEvent(EventLogEntryType.Warning, "Het installeren van updates is voltooid met fouten." & vbNewLine & vbNewLine & _
                              "Details:" & vbNewLine & _
-                              Om_Melding, 8106)
+                              Om_Melding, LOGCODE_INSTALLERENVOLTOOIDMETFOUTEN)
 
                 Else
-                    LogEvent(EventLogEntryType.Information, "Het installeren van updates is voltooid.", 8105)
+                    LogEvent(EventLogEntryType.Information, "Het installeren van updates is voltooid.", LOGCODE_INSTALLERENVOLTOOID)
                 End If
                 Me.Close()
                 End
             Else
                 OutputMelding("Fout bij het kopieren van bestanden", m_In_Silence, 2000, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                LogEvent(EventLogEntryType.Error, "Het installeren van updates is mislukt.", 8107)
+                LogEvent(EventLogEntryType.Error, "Het installeren van updates is mislukt.", LOGCODE_INSTALLERENMISLUKT)
             End If
 
         Catch ex As Exception
@@ -523,7 +523,7 @@ Public Class frmCopy
                 HandleError(ex)
             End If
 
-            LogEvent(EventLogEntryType.Error, "Het installeren van updates is mislukt.", 8107)
+            LogEvent(EventLogEntryType.Error, "Het installeren van updates is mislukt.", LOGCODE_INSTALLERENMISLUKT)
         End Try
     End Sub
 
@@ -930,10 +930,10 @@ Public Class frmCopy
 
             If m_In_RegisterAll Then
                 lblStatus.Text = "Bezig met registreren van bestanden..."
-                LogEvent(EventLogEntryType.Information, "Bezig met registreren van alle bestanden. Aantal = " & m_TeRegistrerenBestandenCollection.Count, 8101)
+                LogEvent(EventLogEntryType.Information, "Bezig met registreren van alle bestanden. Aantal = " & m_TeRegistrerenBestandenCollection.Count, LOGCODE_BEZIGREGISTRERENALLEBESTANDEN)
             Else
                 lblStatus.Text = "Bezig met registreren van gedownloade bestanden..."
-                LogEvent(EventLogEntryType.Information, "Bezig met registreren van gedownloade bestanden. Aantal = " & m_TeRegistrerenBestandenCollection.Count, 8100)
+                LogEvent(EventLogEntryType.Information, "Bezig met registreren van gedownloade bestanden. Aantal = " & m_TeRegistrerenBestandenCollection.Count, LOGCODE_BEZIGREGISTRERENDOWNLOADS)
             End If
 
             lblAantal.Text = ""
@@ -1015,7 +1015,7 @@ Public Class frmCopy
                             ' that exception. It still falls into the counting branch below.
                             If (RegisterResult <> 0) And (RegisterResult <> 9999) Then
                                 LogEvent(EventLogEntryType.Warning, "Fout bij registeren van component: " & System.IO.Path.GetFileName(FileName) & _
-                                         "." & vbNewLine & "Het resultaat van de registratie was: " & RegisterResult & ".", 9991)
+                                         "." & vbNewLine & "Het resultaat van de registratie was: " & RegisterResult & ".", LOGCODE_FOUTREGISTRERENCOMPONENT)
                             Else ' Registratie geslaagd. Tel aantal geregistreerde bestanden op
                                 an_Registers = an_Registers + 1
                             End If
@@ -1023,12 +1023,12 @@ Public Class frmCopy
                             Om_Melding = Om_Melding & "Fout tijdens installeren van " & FileName & ": " & Err.Description
                             LogEvent(EventLogEntryType.Warning, "Tijdens het registeren van component " & System.IO.Path.GetFileName(FileName) & " is een uitzondering opgetreden." & _
                                       vbNewLine & vbNewLine & "Details:" & vbNewLine & _
-                                      exp.ToString, 9993)
+                                      exp.ToString, LOGCODE_EXCEPTIONREGISTRERENCOMPONENT)
                         End Try
                     End If
 
                 Else
-                    LogEvent(EventLogEntryType.Information, "Niet geregistreerd bestand: " & FileName, 8109)
+                    LogEvent(EventLogEntryType.Information, "Niet geregistreerd bestand: " & FileName, LOGCODE_NIETGEREGISTREERDBESTAND)
                 End If
 
                 If pbarVoortgang.Value < pbarVoortgang.Maximum Then
@@ -1040,7 +1040,7 @@ Public Class frmCopy
 
             Next
 
-            LogEvent(EventLogEntryType.Information, "Het registreren van bestanden is voltooid. Aantal geregistreerd: " & an_Registers.ToString, 8102)
+            LogEvent(EventLogEntryType.Information, "Het registreren van bestanden is voltooid. Aantal geregistreerd: " & an_Registers.ToString, LOGCODE_BESTANDENREGISTRERENVOLTOOID)
         End If
 
         ' ---- Verwerken gedownloade rentes ----
@@ -1061,7 +1061,7 @@ Public Class frmCopy
             pbarVoortgang.Maximum = m_RB_Rentes.Count
             lblStatus.Text = "Bezig met verwerken van rentes..."
 
-            LogEvent(EventLogEntryType.Information, "Bezig met verwerken van rentes.", 8103)
+            LogEvent(EventLogEntryType.Information, "Bezig met verwerken van rentes.", LOGCODE_BEZIGVERWERKENRENTES)
 
             lblAantal.Text = "0%"
             lblNaar.Text = ""
@@ -1113,7 +1113,7 @@ Public Class frmCopy
                     Om_Melding = Om_Melding & "Fout tijdens verwerken van rente " & Om_Mij_Klacode
                     LogEvent(EventLogEntryType.Warning, "Tijdens het van rente " & Om_Mij_Klacode & " is een uitzondering opgetreden." & _
                               vbNewLine & vbNewLine & "Details:" & vbNewLine & _
-                              exp.ToString, 9994)
+                              exp.ToString, LOGCODE_EXCEPTIONVERWERKENRENTE)
                 End Try
                 If pbarVoortgang.Value < pbarVoortgang.Maximum Then
                     pbarVoortgang.Value = pbarVoortgang.Value + 1
@@ -1124,7 +1124,7 @@ Public Class frmCopy
             DB.Close()
             DB = Nothing
 
-            LogEvent(EventLogEntryType.Information, "Het verwerken van rentes is voltooid.", 8104)
+            LogEvent(EventLogEntryType.Information, "Het verwerken van rentes is voltooid.", LOGCODE_RENTESVERWERKENVOLTOOID)
         End If
 
         If Not m_In_RegisterAll Then
@@ -1490,13 +1490,13 @@ Public Class frmCopy
             End If
 
             If Not Result Then
-                LogEvent(EventLogEntryType.Warning, "Installeren van Windows Service mislukt: " & Location & ".", 9995)
+                LogEvent(EventLogEntryType.Warning, "Installeren van Windows Service mislukt: " & Location & ".", LOGCODE_FOUTINSTALLERENWINDOWSSERVICE)
             Else
-                LogEvent(EventLogEntryType.Information, "Installeren van Windows Service voltooid: " & Location & ".", 8111)
+                LogEvent(EventLogEntryType.Information, "Installeren van Windows Service voltooid: " & Location & ".", LOGCODE_INSTALLERENWINDOWSSERVICEVOLTOOID)
             End If
 
         Catch ex As Exception
-            LogEvent(EventLogEntryType.Warning, "Fout bij installeren van Windows Service: " & Location & "." & vbNewLine & "Foutmelding: " & ex.Message, 9996)
+            LogEvent(EventLogEntryType.Warning, "Fout bij installeren van Windows Service: " & Location & "." & vbNewLine & "Foutmelding: " & ex.Message, LOGCODE_EXCEPTIONINSTALLERENWINDOWSSERVICE)
 
         End Try
     End Sub

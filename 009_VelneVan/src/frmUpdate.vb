@@ -700,7 +700,7 @@ Public Class frmUpdate
         Try
             m_IconThread.Resume()
 
-            Registry.SetValue(Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(10))
+            Registry.SetValue(Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(ENUM_UpdateStatus.E_usDownloadStart))
             cmdDownload.Enabled = False
             m_In_DownloadComplete = False
 
@@ -712,11 +712,11 @@ Public Class frmUpdate
                 m_In_Minimized = True
             End If
 
-            LogEvent(EventLogEntryType.Information, "Briralia is bezig met het downloaden van updates.", 8014)
+            LogEvent(EventLogEntryType.Information, "Briralia is bezig met het downloaden van updates.", LOGCODE_BEZIGMETDOWNLOADENUPDATES)
 
             ProcessDownloadCollection()
 
-            Registry.SetValue(Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(15))
+            Registry.SetValue(Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "UpdateStatus", CStr(ENUM_UpdateStatus.E_usDownloadDone))
         Catch ex As Exception
             m_Error.Om_Functie = "cmdDownload_Click"
             m_Error.Cd_ErrorNiveau = ApplicationError.ErrorLevelType.E_elNietKritiek
@@ -776,7 +776,7 @@ Public Class frmUpdate
         Dim oProcess As New Process
         Dim oProcesses() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcesses()
         Dim In_Met_PopUp As Boolean = False
-        Dim galgenmaal As Short = 0
+        Dim cd_EventId As Short = 0
         Dim Antwoord As MsgBoxResult
 
         Try
@@ -807,18 +807,18 @@ Public Class frmUpdate
                             End If
 
                             cmdInstall.Enabled = False
-                            galgenmaal = CShort(8010)
+                            cd_EventId = LOGCODE_BEZIGMETINSTALLERENUPDATES_2
 
                         End If
                     End If
                 Else
                     cmdInstall.Enabled = False
-                    If galgenmaal = 0 Then
-                        galgenmaal = CShort(8011)
+                    If cd_EventId = 0 Then
+                        cd_EventId = LOGCODE_BEZIGMETINSTALLERENUPDATES_3
                     End If
                 End If
             Next
-            LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", galgenmaal)
+            LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", cd_EventId)
 
             Shell("""" & m_Om_ExecutablePath & "weldario.exe" & """")
 
@@ -1404,7 +1404,7 @@ Public Class frmUpdate
     Public Sub ProcessDownloadCollection()
 
         pgbComponenten.Maximum = m_CollectieToDownload.Count()
-        m_File_Id = CInt(1)
+        m_File_Id = 1
         DownloadFromServer(m_CollectieToDownload(m_File_Id))
     End Sub
 
@@ -1484,14 +1484,14 @@ Public Class frmUpdate
                 m_WebClient.DownloadFileAsync(New Uri(Om_DownloadUrl), m_DownloadFile)
 
                 lblComponent.Text = "Downloaden " & ScreenName(m_CollectieToDownload(m_File_Id)) & "..."
-                lblComponenten.Text = CStr((pgbComponenten.Value * 100) / (pgbComponenten.Maximum) + CInt(1.ToString)) & "%"
-                SysTray.Text = CStr((pgbComponenten.Value * 100) / (pgbComponenten.Maximum) + CInt(1.ToString)) & "%"
+                lblComponenten.Text = CStr((pgbComponenten.Value * 100) / (pgbComponenten.Maximum) + 1) & "%"
+                SysTray.Text = CStr((pgbComponenten.Value * 100) / (pgbComponenten.Maximum) + 1) & "%"
 
                 pgbComponent.Refresh()
             Catch ex As Exception
                 SysTray.Text = "Briralia update kan geen verbinding maken met de updateserver."
                 lblTekst.Text = "Mogelijk geen verbinding met INET/Werkzaamheden aan server."
-                LogEvent(EventLogEntryType.Warning, SysTray.Text, 7001)
+                LogEvent(EventLogEntryType.Warning, SysTray.Text, LOGCODE_GEENVERBINDINGMETUPDATESERVER_1)
                 ToolTip("Briralia update kan geen verbinding maken met de updateserver", "Klik hier voor meer informatie")
             End Try
         End With
@@ -1511,7 +1511,7 @@ Public Class frmUpdate
                 pgbComponenten.Value = m_File_Id
                 m_File_Id = m_File_Id + 1
 
-                Call DownloadFromServer(m_CollectieToDownload(CInt(m_File_Id)))
+                Call DownloadFromServer(m_CollectieToDownload(m_File_Id))
 
             ElseIf m_File_Id = m_CollectieToDownload.Count Then
                 '#########################################################################################
@@ -1527,7 +1527,7 @@ Public Class frmUpdate
                 If Not m_ComponentUpdate.In_VelneVan Then
                     If m_ComponentUpdate.DownloadedFiles.Count <> 0 Then
                         ToolTip("Het downloaden van de updates is mislukt", "U kunt het later nogmaals proberen of contact opnemen met de helpdesk")
-                        LogEvent(EventLogEntryType.Error, "Het downloaden van de updates is mislukt.", 9002)
+                        LogEvent(EventLogEntryType.Error, "Het downloaden van de updates is mislukt.", LOGCODE_HETDOWNLOADENISMISLUKT)
                         Me.Close()
                         End
 
@@ -1537,7 +1537,7 @@ Public Class frmUpdate
                 If m_Cd_Mode <> ENUM_StartupMode.E_smSilenceMode Then
                     If m_Cd_Mode <> ENUM_StartupMode.E_smSilenceDownload Then
                         If (m_ComponentUpdate.In_VelneVan) Then
-                            LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", 6001)
+                            LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", LOGCODE_BEZIGMETINSTALLERENUPDATES_1)
                             Me.Close()
                             Shell("""" & m_Om_ExecutablePath & "WeldaRio.exe"" -h", AppWinStyle.MinimizedNoFocus)
                         End If
@@ -1550,7 +1550,7 @@ Public Class frmUpdate
                         lblComponent.Text = "Het downloaden van de updates is voltooid."
                         lblComponenten.Text = "100%"
                         SysTray.Text = "Het downloaden van de updates is voltooid."
-                        LogEvent(EventLogEntryType.Information, SysTray.Text, 6002)
+                        LogEvent(EventLogEntryType.Information, SysTray.Text, LOGCODE_DOWNLOADENVOLTOOID)
 
                         pgbComponenten.Value = m_File_Id
 
@@ -1586,7 +1586,7 @@ Public Class frmUpdate
                     lblComponenten.Text = "100%"
 
                     Registry.SetValue(Registry.LocalMachine.ToString & m_Om_RegisterRootKey, "DownloadComplete", "True")
-                    LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", 8013)
+                    LogEvent(EventLogEntryType.Information, "De Briralia Installer is bezig met het installeren van de updates.", LOGCODE_BEZIGMETINSTALLERENUPDATES_4)
                     If m_ComponentUpdate.In_VelneVan Then
                         Me.Close()
                         Shell("""" & m_Om_ExecutablePath & "WeldaRio.exe"" -h", AppWinStyle.MinimizedNoFocus)
@@ -1636,7 +1636,7 @@ Public Class frmUpdate
             End
         End If
         If Not IO.File.Exists(m_DownloadFile & ".cab") Then
-            Call LogEvent(EventLogEntryType.Warning, "Het uit te pakken bestand '" & m_DownloadFile & ".cab' is niet aanwezig.", 5001)
+            Call LogEvent(EventLogEntryType.Warning, "Het uit te pakken bestand '" & m_DownloadFile & ".cab' is niet aanwezig.", LOGCODE_HETUITTEPAKKENBESTANDISNIETAANWEZIG)
         End If
         Try
             Om_Commando = """" & Om_Melding & "extract.exe"" """ &
@@ -1905,7 +1905,7 @@ Public Class frmUpdate
         Dim collReadOnlyCol As Collections.ObjectModel.ReadOnlyCollection(Of String)
 
         collReadOnlyCol = My.Computer.FileSystem.GetFiles(RootDir, FileIO.SearchOption.SearchAllSubDirectories)
-        m_An_Files = CInt(collReadOnlyCol.Count.ToString)
+        m_An_Files = collReadOnlyCol.Count
 
     End Sub
 
