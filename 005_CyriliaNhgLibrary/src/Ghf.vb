@@ -539,7 +539,7 @@ Public Class Ghf
 			'HIER wordt berekend op inkomen excl.
 			'Zoals ik begrepen had moest het inclusief.
 
-			dblInkomenTotaal = CDbl(dblInkomenKlein)
+			dblInkomenTotaal = dblInkomenKlein
 
 			'Trek de alimentatie betaling van het toetsingsinkomen af (1-10):
 			If _In_AlimentatieAchteraf Then
@@ -601,10 +601,10 @@ Public Class Ghf
 
 			'Bereken verhoging EBV
 			If dblInkomenTotaal > _Tarieven.Ghf.Bd_EbvInkomenMin Then
-				If (_Cd_Energieklasse = 12 Or _Cd_Energieklasse = 13) And _In_Aankoop Then
+				If (_Cd_Energieklasse = modNhgConstants.ENUM_EnergieklasseType.E_eklEnergieNeutraal Or _Cd_Energieklasse = modNhgConstants.ENUM_EnergieklasseType.E_eklNulOpDeMeter) And _In_Aankoop Then
 					_Bd_MaxHypotheek += _Tarieven.Ghf.Bd_VrijstellingEnergieNeutraal
-				ElseIf (Array.IndexOf(New Integer() {1, 10, 11}, _Cd_Energieklasse) > -1 And _In_Aankoop) Or
-				 (_Cd_Financiering = modNhgConstants.ENUM_TypeFinanciering.E_tfAankoopNieuwbouw And _Cd_Energieklasse = 0) Then
+				ElseIf (Array.IndexOf(New Integer() {modNhgConstants.ENUM_EnergieklasseType.E_eklA__, modNhgConstants.ENUM_EnergieklasseType.E_eklA___, modNhgConstants.ENUM_EnergieklasseType.E_eklA____}, _Cd_Energieklasse) > -1 And _In_Aankoop) Or
+				 (_Cd_Financiering = modNhgConstants.ENUM_TypeFinanciering.E_tfAankoopNieuwbouw And _Cd_Energieklasse = modNhgConstants.ENUM_EnergieklasseType.E_eklOnbekend) Then
 
 					_Bd_MaxHypotheek += _Tarieven.Ghf.Bd_VrijstellingEBV
 				End If

@@ -81,7 +81,7 @@ Partial Public Class Nhg
 			' Box 3 is clamped at 0, so a deductible amount above the total debt gives no box 3
 			' cost. Value 2 under GHF selects linear repayment; anything else uses the annuity
 			' factor.
-			If Me._In_Ghf And _Cd_AflosvormRestschuld = 2 Then
+			If Me._In_Ghf And _Cd_AflosvormRestschuld = TYPAFLOSVORMLINEAIR Then
 				If _Bd_RestschuldAftrekbaar > 0 Then
 					' Linear repayment: one month's principal plus one month's interest (pc/1200)
 					' on the average of the balance before and after that payment. For example,
@@ -252,7 +252,7 @@ Partial Public Class Nhg
 			In_Annuiteit = Read_NodeAsBoolean(leningdeelElement, "in_huidig")
 			If In_Annuiteit = True Then
 				'voor deze aflosvormen de totale looptijd, anders de restant looptijd
-				expectedAflosVormTypes = New Integer() {5, 4, 13}
+				expectedAflosVormTypes = New Integer() {TYPAFLOSVORMAFLOSVRIJ, TYPAFLOSVORMSPAAR, TYPAFLOSVORMSPAARREKENING}
 				If Array.IndexOf(expectedAflosVormTypes, Read_NodeAsInteger(leningdeelElement, "cd_aflosvorm")) > -1 Then
 					Looptijd = Read_NodeAsInteger(leningdeelElement, "an_mnd")
 				Else
@@ -316,7 +316,7 @@ Partial Public Class Nhg
 			Pc_Ls = 0
 			Pc_Rentevast = 0
 
-			If Read_NodeAsInteger(leningdeelElement, "cd_renteafspraak") = 5 Then
+			If Read_NodeAsInteger(leningdeelElement, "cd_renteafspraak") = ENUM_HDN_RenteAfspraken.E_raPlafondClick Then
 				'plafondrente overnemen
 				Pc_Rentevast = Read_NodeAsDouble(leningdeelElement, "pc_renteplafond")
 			Else
@@ -393,7 +393,7 @@ Partial Public Class Nhg
 									Read_NodeAsDate(leningdeelElement, "dt_aanvangoorspronkelijk"))
 		End If
 
-		expectedAflosVormTypes = New Integer() {1, 21, 20, 2, 4, 13}
+		expectedAflosVormTypes = New Integer() {TYPAFLOSVORMANNUITEIT, TYPAFLOSVORMANNUITEITBLOK, TYPAFLOSVORMANNUITEITUITGESTELD, TYPAFLOSVORMLINEAIR, TYPAFLOSVORMSPAAR, TYPAFLOSVORMSPAARREKENING}
 		In_VerwachteAflosvorm = Array.IndexOf(expectedAflosVormTypes, Read_NodeAsInteger(leningdeelElement, "cd_aflosvorm")) > -1
 
 		'vanaf normjaar 2018: rentevast tot einde looptijd

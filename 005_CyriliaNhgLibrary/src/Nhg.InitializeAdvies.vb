@@ -137,8 +137,8 @@ Partial Public Class Nhg
         _Cd_Geldgever = XmlFunctions.Read_NodeAsString(_LeningElement, "cd_geldgever")
         _Cd_Financiering = CType(XmlFunctions.Read_NodeAsInteger(_LeningElement, "cd_financiering"), ENUM_TypeFinanciering)
         ' True only for purchase of an existing or a newly built home.
-        _In_Aankoop = CType(_Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopBestaandeBouw _
-        Or _Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopNieuwbouw, Boolean)
+        _In_Aankoop = _Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopBestaandeBouw _
+        Or _Cd_Financiering = ENUM_TypeFinanciering.E_tfAankoopNieuwbouw
         _Bd_Aanvangsstorting = XmlFunctions.Read_NodeAsDouble(_LeningElement, "bd_aanvangsstorting")
         _Bd_AfsluitProvisie = XmlFunctions.Read_NodeAsDouble(_LeningElement, "bd_afsluitprovisie")
         _Bd_Adviseringskosten = XmlFunctions.Read_NodeAsDouble(_LeningElement, "bd_adviseringskosten")
@@ -572,7 +572,7 @@ Partial Public Class Nhg
                 lMnd_Van = CInt(Val(WerkelijkeMaandlastElement.GetAttribute("mnd_van")))
                 lMnd_Tm = CInt(Val(WerkelijkeMaandlastElement.GetAttribute("mnd_tm")))
                 For iMnd = lMnd_Van To lMnd_Tm
-                    _Bd_WerkelijkeMaandlast(iMnd) = CDbl(Val(WerkelijkeMaandlastElement.InnerText))
+                    _Bd_WerkelijkeMaandlast(iMnd) = Val(WerkelijkeMaandlastElement.InnerText)
                 Next iMnd
             Next WerkelijkeMaandlastElement
         End If
@@ -584,7 +584,7 @@ Partial Public Class Nhg
                 lMnd_Van = CInt(Val(WerkelijkeMaandlastKredietElement.GetAttribute("mnd_van")))
                 lMnd_Tm = CInt(Val(WerkelijkeMaandlastKredietElement.GetAttribute("mnd_tm")))
                 For iMnd = lMnd_Van To lMnd_Tm
-                    _Bd_WerkelijkeMaandlastKrediet(iMnd) = CDbl(Val(WerkelijkeMaandlastKredietElement.InnerText))
+                    _Bd_WerkelijkeMaandlastKrediet(iMnd) = Val(WerkelijkeMaandlastKredietElement.InnerText)
                 Next iMnd
             Next WerkelijkeMaandlastKredietElement
         End If

@@ -47,10 +47,10 @@ Partial Public Class Nhg
 
         For Each leningdeel As XmlElement In leningdeelnodes
             Dim Bd As Double = XmlFunctions.Read_NodeAsDouble(leningdeel, "bd")
-            Dim Bd_afrekbaar As Double = Max(Bd - XmlFunctions.Read_NodeAsDouble(leningdeel, "bd_aftrekbaar"), 0)
-            If Bd = 0 Or Bd_afrekbaar = 0 Then Continue For
+            Dim Bd_NietAftrekbaar As Double = Max(Bd - XmlFunctions.Read_NodeAsDouble(leningdeel, "bd_aftrekbaar"), 0)
+            If Bd = 0 Or Bd_NietAftrekbaar = 0 Then Continue For
 
-            Dim Pc_Box3 As Double = (Bd_afrekbaar / Bd) * 100
+            Dim Pc_Box3 As Double = (Bd_NietAftrekbaar / Bd) * 100
             Dim WerkelijkeMaandlastNode As XmlElement = leningdeel.SelectSingleNode("werkelijkemaandlast")
             If WerkelijkeMaandlastNode Is Nothing Or _Bd_WlBox3Correctie.GetUpperBound(0) = 0 Then Continue For
             For Each werkelijkemaandlast_Bd As XmlElement In WerkelijkeMaandlastNode.SelectNodes("bd")
@@ -170,7 +170,7 @@ Partial Public Class Nhg
                             _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioUWV
                         ElseIf _In_Arbeidsmarktscan(Anv_Id, Anv_Inkomen) Then
                             _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioArbeidsmarktscan
-                        ElseIf _Cd_Dienstverband(Anv_Id, Anv_Inkomen) = 8 Then
+                        ElseIf _Cd_Dienstverband(Anv_Id, Anv_Inkomen) = ENUM_Cd_Dienstverband.E_cdfPensioen Then
                             _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioPespectiefverklaring
                         Else
                             _Cd_ToetsinkomenComponenten(Anv_Id) = _Cd_ToetsinkomenComponenten(Anv_Id) Or ENUM_ToetsinkomenOpties.E_tioWerkgeversverklaring

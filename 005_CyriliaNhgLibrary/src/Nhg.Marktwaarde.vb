@@ -81,7 +81,7 @@ Partial Public Class Nhg
                 lc_In_Alternatief = _In_Aankoop
             Case TariefLibrary.Cyrilia.TariefLibrary.ENUM_OnderpandNormType.E_onExecutiewaardeObvOndernemer
                 For anv As Integer = 1 To _An_Aanvragers
-                    lc_In_Alternatief = lc_In_Alternatief Or _In_Inkomensvorm(anv, 2, 0) Or _In_Inkomensvorm(anv, 3, 0)
+                    lc_In_Alternatief = lc_In_Alternatief Or _In_Inkomensvorm(anv, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWinstUitOnderneming, 0) Or _In_Inkomensvorm(anv, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, 0)
                 Next
         End Select
 
@@ -252,7 +252,7 @@ Partial Public Class Nhg
             Else
                 ' Without buyer's costs, the purchase price counts at 97 percent. Example: 300000
                 ' becomes 291000.
-                lc_Bd_Koopsom = _Bd_Koopsom * 0.97F
+                lc_Bd_Koopsom = _Bd_Koopsom * SNGPCVON
             End If
 
             ' The lower of price and pre-work value is used, except for a purchase where the
@@ -342,8 +342,7 @@ Partial Public Class Nhg
 #End Region
 
     Private Sub ThrowOngeldigeAdviesXml(ByVal om_Melding As String)
-        Dim lo_OngeldigeAdviesXmlException As New Exception(om_Melding)
-        Throw lo_OngeldigeAdviesXmlException
+        Throw New Exception(om_Melding)
     End Sub
 
 End Class

@@ -44,8 +44,7 @@ Partial Public Class Nhg
 
         ' The rate is rounded to 3 decimals before it is stored as a Single. In the quick test the
         ' residual-debt rate follows the test rate.
-        Dim pc_RondtoetsrenteAf As Double = modNhgFunctions.RondAf(pc_Toetsrente, 3)
-        _Pc_Toetsrente = CType(pc_RondtoetsrenteAf, Single)
+        _Pc_Toetsrente = CSng(modNhgFunctions.RondAf(pc_Toetsrente, 3))
         If _In_Sneltoets Then _Pc_Restschuld = _Pc_Toetsrente
 
     End Sub
@@ -280,7 +279,7 @@ Partial Public Class Nhg
         Dim bd_Result As Double = 0.0
         Dim lst_ToegestaneMaandlast As New List(Of ToegestaneMaandlastStructure)
         Dim lst_ToegestaneMaandlastBox3 As New List(Of ToegestaneMaandlastStructure)
-        Dim arrBd_HoudbareMaandlast() As Double = New Double(_LooptijdJrToets * 12) {}
+        Dim arrBd_OverigeMaandlasten() As Double = New Double(_LooptijdJrToets * 12) {}
         bd_RestschuldLndDefinitief = 0
 
         ReDim _Bd_ToegestaneMaandlast(_LooptijdJrToets * 12)
@@ -311,10 +310,10 @@ Partial Public Class Nhg
         Fill_Woonquotes(_Pc_WoonquoteBox1, True)
         Fill_Woonquotes(_Pc_WoonquoteBox3, False)
         Fill_MaandlastKredieten()
-        Fill_Toetsinkomen(_Pc_WoonquoteBox1, arrBd_HoudbareMaandlast)
+        Fill_Toetsinkomen(_Pc_WoonquoteBox1, arrBd_OverigeMaandlasten)
         If Not _In_Ghf Then Get_ToetsinkomenComponenten()
 
-        Fill_MaximaleHypotheekBox(_Pc_WoonquoteBox1, arrBd_HoudbareMaandlast, _Bd_ToegestaneMaandlastBox1, lst_ToegestaneMaandlast, bd_RestschuldLndDefinitief) ' uit laatste aow-periode
+        Fill_MaximaleHypotheekBox(_Pc_WoonquoteBox1, arrBd_OverigeMaandlasten, _Bd_ToegestaneMaandlastBox1, lst_ToegestaneMaandlast, bd_RestschuldLndDefinitief) ' uit laatste aow-periode
 
         _Pc_Woonquote = _Pc_WoonquoteBox1(_Mnd_Zwaarst)
 
@@ -335,7 +334,7 @@ Partial Public Class Nhg
         If bd_TotaalBox3 > 0 Then
             ' The box-3 variant replaces the box-1 result only when the box-3 total is larger than
             ' the box-3 maximum. Otherwise all box-1 values set above stay in force.
-            Fill_MaximaleHypotheekBox(_Pc_WoonquoteBox3, arrBd_HoudbareMaandlast, _Bd_ToegestaneMaandlastBox3, lst_ToegestaneMaandlastBox3, _Bd_MaxHypotheekBox3)
+            Fill_MaximaleHypotheekBox(_Pc_WoonquoteBox3, arrBd_OverigeMaandlasten, _Bd_ToegestaneMaandlastBox3, lst_ToegestaneMaandlastBox3, _Bd_MaxHypotheekBox3)
 
             ' Als maximale hypotheek box 3 > dan maximale hypotheek dan pas aanpassen
             If bd_TotaalBox3 > _Bd_MaxHypotheekBox3 Then
@@ -470,7 +469,7 @@ Partial Public Class Nhg
 
             If Aof Then
                 Mnd_Toetsperiode = Get_Mnd_LooptijdLeningdeel(cd_AflosVorm, An_Mnd, an_mnd_oorspronkelijk, True)
-                If cd_AflosVorm = 5 Then
+                If cd_AflosVorm = TYPAFLOSVORMAFLOSVRIJ Then
                     ' Repayment form 5 always counts the full 360 months.
                     i_Aow = 360
                 Else
@@ -491,7 +490,7 @@ Partial Public Class Nhg
             If Aof Then
 
                 ' 20081110: Check van einddatum lening t.o.v. einde looptijd toetsperiode (LoopTijdToets)
-                in_AnnuiteitOfLineair = Array.IndexOf({1, 2}, cd_AflosVorm) > -1
+                in_AnnuiteitOfLineair = Array.IndexOf({TYPAFLOSVORMANNUITEIT, TYPAFLOSVORMLINEAIR}, cd_AflosVorm) > -1
                 If in_AnnuiteitOfLineair Then
                     dt_Ingang = XmlFunctions.Read_NodeAsDate(x_EnL, "dt_aanvang")
                     If dt_Ingang <> Nothing Then

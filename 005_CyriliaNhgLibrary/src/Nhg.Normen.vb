@@ -39,7 +39,7 @@ Partial Public Class Nhg
                 '-------------------------------------------------------------------------------
                 ' Restschuld die in aanmerking komt voor NHG
                 '-------------------------------------------------------------------------------
-                If Array.IndexOf({1, 2}, Read_NodeAsInteger(El_Leningdeel, "cd_aflosvorm")) <= -1 Then
+                If Array.IndexOf({TYPAFLOSVORMANNUITEIT, TYPAFLOSVORMLINEAIR}, Read_NodeAsInteger(El_Leningdeel, "cd_aflosvorm")) <= -1 Then
                     ' Parts with aflosvorm 1 or 2 go to Bd_Aflossingsvrij. All other parts count
                     ' as Restsaldo, reduced by their capital-building dekkingen.
                     Bd_Restsaldo += Read_NodeAsDouble(El_Leningdeel, "bd")      '***  te financieren pand  ***
@@ -222,12 +222,9 @@ Partial Public Class Nhg
 
         ' 20200131 CheckVerbouwVov_200120
         If _Cd_Financiering = ENUM_TypeFinanciering.E_tfOversluiten And _Bd_Koopsom > _Bd_Vov And _Bd_Verbouw > 0 Then
-            Dim ok As Boolean
-            ' ok is True when the gap between Koopsom and VOV exceeds own money plus the listed
-            ' other funding, and that leads to the message. _Bd_OverigeFinanciering needs indexes
-            ' 1 and 2.
-            ok = _Bd_Koopsom - _Bd_Vov > _Bd_EigenGeld + _Bd_InbrengKrediet + _Bd_Familielening + _Bd_OverigeFinanciering(1) + _Bd_OverigeFinanciering(2)
-            If ok Then
+            ' The message is added when the gap between Koopsom and VOV exceeds own money plus the
+            ' listed other funding. _Bd_OverigeFinanciering needs indexes 1 and 2.
+            If _Bd_Koopsom - _Bd_Vov > _Bd_EigenGeld + _Bd_InbrengKrediet + _Bd_Familielening + _Bd_OverigeFinanciering(1) + _Bd_OverigeFinanciering(2) Then
                 AddMelding("- NHG niet mogelijk omdat de huidige restantschuld hoger is dan de marktwaarde (voor verbouwing);", om_Melding)
             End If
         End If
@@ -251,15 +248,14 @@ Partial Public Class Nhg
 
             An_Aflosvorm = Read_NodeAsInteger(El_Leningdeel, "cd_aflosvorm")
 
-            ' Despite its name, Bd_Aftrekbaar holds the part of bd that is not aftrekbaar. Both
-            ' amounts are rounded first, so a difference in cents alone does not trigger the rule.
-            Dim Bd_Aftrekbaar As Double = Round(Read_NodeAsDouble(El_Leningdeel, "bd")) - Round(Read_NodeAsDouble(El_Leningdeel, "bd_aftrekbaar"))
+            ' Both amounts are rounded first, so a difference in cents alone does not trigger the rule.
+            Dim Bd_NietAftrekbaar As Double = Round(Read_NodeAsDouble(El_Leningdeel, "bd")) - Round(Read_NodeAsDouble(El_Leningdeel, "bd_aftrekbaar"))
 
             ' Lenders LL and XX and parts marked in_huidig are exempt.
             If Not _Cd_Geldgever = "LL" _
             And Not _Cd_Geldgever = "XX" _
-            And Bd_Aftrekbaar > 0 _
-            And Not (An_Aflosvorm = 1 Or An_Aflosvorm = 2) _
+            And Bd_NietAftrekbaar > 0 _
+            And Not (An_Aflosvorm = TYPAFLOSVORMANNUITEIT Or An_Aflosvorm = TYPAFLOSVORMLINEAIR) _
             And Not Read_NodeAsBoolean(El_Leningdeel, "in_huidig") Then
                 AddMelding("- De aflosvorm van een (gedeeltelijk) niet aftrekbaar leningdeel moet lineair of annuïtair dalend zijn;", om_Melding)
             End If
@@ -479,7 +475,7 @@ Partial Public Class Nhg
         For Each El_Aanvrager In Nd_Aanvragers
             ' The array holds indexes 0 to 2, so this loop handles at most two aanvrager nodes.
             In_Tijdelijk_Dienstverband(An_Routenr) = Read_NodeAsBoolean(El_Aanvrager, "in_tijdelijkdienstverband")
-            Eigengeld = Eigengeld Or _In_Inkomensvorm(An_Routenr, 2, 0) Or _In_Inkomensvorm(An_Routenr, 3, 0)
+            Eigengeld = Eigengeld Or _In_Inkomensvorm(An_Routenr, ENUM_InkomensvormType.E_ivWinstUitOnderneming, 0) Or _In_Inkomensvorm(An_Routenr, ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, 0)
             An_Routenr += 1
         Next
 

@@ -171,7 +171,7 @@ Partial Public Class Nhg
         Dim hoogsteInkomen_Anv_Id, toeslagAanvrager_Anv_Id As Byte, jr_Hoogsteinkomen As Int16
         Dim woonquote As Double, In_Tweeverdieners As Boolean, Bd_OndergrensWoonquoteTweeverdieners As Double
         Dim mnd As Int16, In_OpslagWoonquote As Boolean, Pc_OpslagWoonquoteTweeverdieners As Double
-        Dim In_BasisWoonquote, pensioenmnd As Boolean, maxLeningBedrag As Single
+        Dim In_BasisWoonquote, pensioenmnd As Boolean, Pc_WoonquoteMax As Single
 
         In_Tweeverdieners = _An_Aanvragers = 2 And IIf(_In_Ghf, _GhfToetsInfo.In_WoonquoteTweeverdieners, True)
         Bd_OndergrensWoonquoteTweeverdieners = IIf(_In_Ghf, _GhfToetsInfo.Bd_OndergrensWoonquoteTweeverdieners, _Bd_OndergrensWoonquoteTweeverdieners)
@@ -214,8 +214,8 @@ Partial Public Class Nhg
                 If In_BasisWoonquote Then In_BasisWoonquote = If(_Tarieven.GetNormjaar < 2016, Fetch_Bd_Inkomen(toeslagAanvrager_Anv_Id, mnd, False) > 0 Or _In_Overleden(toeslagAanvrager_Anv_Id), _An_Aanvragers = 1 Or _In_Overleden(toeslagAanvrager_Anv_Id))
 
                 If In_BasisWoonquote Then
-                    maxLeningBedrag = _Tarieven.Nhg.GetPc_Toegestane_FinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
-                    Pc_Quote(mnd) = Min(Pc_Quote(mnd) + _Tarieven.Nhg.Pc_OpslagWoonquote, maxLeningBedrag)
+                    Pc_WoonquoteMax = _Tarieven.Nhg.GetPc_Toegestane_FinLast(_Tarieven.Nhg.Bd_OpslagInkomenMax, IIf(In_CheckInkomenBuitenlands, _In_BuitenlandsInkomen(hoogsteInkomen_Anv_Id), True), Not In_CheckInkomenBuitenlands, pensioenmnd, _Pc_Toetsrente)
+                    Pc_Quote(mnd) = Min(Pc_Quote(mnd) + _Tarieven.Nhg.Pc_OpslagWoonquote, Pc_WoonquoteMax)
                     ' This is set once any month gets the surcharge and is never reset here.
                     _In_OpslagWoonquote = True
                 End If

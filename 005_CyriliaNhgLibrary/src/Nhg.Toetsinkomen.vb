@@ -46,8 +46,8 @@ Partial Public Class Nhg
 
                     If _In_Inkomenspecificatie(aanvrager) Then
 
-                        ' A separate quick test leaves out profit distributions, commission and
-                        ' holiday allowance.
+                        ' A separate quick test leaves out WinstUitOnderneming, OverigeWerkzaamheden,
+                        ' OverigeUitkering and Verhuur.
                         If Not _In_LosseSneltoets Then
                             AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivWinstUitOnderneming, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
                             AddInkomensvorm(aanvrager, TariefLibrary.Cyrilia.TariefLibrary.ENUM_InkomensvormType.E_ivOverigeWerkzaamheden, _Pc_InkomenMeetellen, _Om_InkomenMeetellen, jr, _Bd_InkomenGhf(aanvrager, jr))
@@ -164,7 +164,7 @@ Partial Public Class Nhg
                     Next
                 End If
                 ' A credit with no remaining balance in the first year adds no burden, except the
-                ' GeenLening form, which is always counted.
+                ' PrivateLease form, which is always counted.
                 If Bd_RestantHoofdsom(1) <= 0 And cd_kredietvorm <> TariefLibrary.Cyrilia.TariefLibrary.ENUM_KredietvormType.E_kvPrivateLease Then Continue For
                 Dim an_mnd_looptijd As Integer = XmlFunctions.Read_NodeAsInteger(Kredietxml, "an_mnd_looptijd")
                 Dim pc_rente As Double = XmlFunctions.Read_NodeAsDouble(Kredietxml, "pc_rente")
@@ -320,8 +320,8 @@ Partial Public Class Nhg
                 NaamInkomenBij = (NaamInkomenBij + 1)
             End If
             For aanvrager As Byte = 1 To _An_Aanvragers
-                Dim InIkgBogus As Boolean = False
-                _Bd_Toetsinkomen(jr) = (_Bd_Toetsinkomen(jr) + Fetch_Bd_Inkomen(aanvrager, jr, InIkgBogus))
+                Dim In_InkomenOverruled As Boolean = False
+                _Bd_Toetsinkomen(jr) = (_Bd_Toetsinkomen(jr) + Fetch_Bd_Inkomen(aanvrager, jr, In_InkomenOverruled))
                 If _In_Ghf Then
                     ' The ground-lease canon is deducted once per month, on applicant 1 only.
                     If aanvrager = 1 And Not _GhfToetsInfo.In_ErfpachtAchteraf Then
@@ -329,16 +329,16 @@ Partial Public Class Nhg
                     End If
                     ' This is the deferred counterpart of the capital step in Fill_InkomenGhf,
                     ' with the same lender rule and cap.
-                    If _GhfToetsInfo.In_VermogenAchteraf And Not InIkgBogus Then
+                    If _GhfToetsInfo.In_VermogenAchteraf And Not In_InkomenOverruled Then
                         If Not (_Cd_Geldgever = "BB" Or _Cd_Geldgever = "RE") Or _Bd_VrijVermogen(aanvrager) >= 100000 Then
                             _Bd_Toetsinkomen(jr) = _Bd_Toetsinkomen(jr) + _Bd_VrijVermogen(aanvrager) * (Math.Min(_GhfToetsInfo.Pc_VermogenMeetellen, _Pc_Toetsrente) / 1200.0F)
                         End If
                     End If
-                    If _GhfToetsInfo.In_AlimentatieAchteraf And Not InIkgBogus Then
+                    If _GhfToetsInfo.In_AlimentatieAchteraf And Not In_InkomenOverruled Then
                         _Bd_Toetsinkomen(jr) = (_Bd_Toetsinkomen(jr) - _Bd_MaandlastVerplichtingen(aanvrager, jr))
                     End If
                 Else
-                    If _Tarieven.Nhg.In_AlimentatieAchteraf And Not InIkgBogus Then
+                    If _Tarieven.Nhg.In_AlimentatieAchteraf And Not In_InkomenOverruled Then
                         _Bd_Toetsinkomen(jr) = (_Bd_Toetsinkomen(jr) - _Bd_MaandlastVerplichtingen(aanvrager, jr))
                     End If
                 End If
@@ -347,7 +347,7 @@ Partial Public Class Nhg
 
             ' Yearly administration costs are spread over twelve months; credit burdens are added
             ' unless the actual monthly burden is tested.
-            Bd_OverigeMaandlasten(jr) = (CDbl(_GhfToetsInfo.Bd_Administratiekosten) / 12.0)
+            Bd_OverigeMaandlasten(jr) = (_GhfToetsInfo.Bd_Administratiekosten / 12.0)
             If Not _In_WerkelijkeMaandlastToets Then
                 Bd_OverigeMaandlasten(jr) = (Bd_OverigeMaandlasten(jr) + _Bd_MaandlastKredieten(0, jr))
             End If

@@ -41,7 +41,7 @@ Friend Module modNhgFunctions
         'bepaal annuiteitsfactor
         If pc_Rente <> 0 Then
             Dim bd_Fct As Double
-            bd_Fct = CDbl((1 + pc_Rente / 1200) ^ an_Mnd)
+            bd_Fct = (1 + pc_Rente / 1200) ^ an_Mnd
             ' Yearly factor, 12 times the monthly annuity factor. With 6% over 360 months,
             ' (1.005)^360 is about 6.0226 and the factor about 0.0719.
             Return pc_Rente / 100 * bd_Fct / (bd_Fct - 1)
