@@ -21,7 +21,7 @@ Public Class WelriviaConversie
         Dim saveXML As New SaveFileDialog
         Dim saveFile As String = ""
 
-        Dim saveHxb As New SaveFileDialog
+        Dim saveHbxDialog As New SaveFileDialog
         Dim saveHbx As String = ""
 
         Dim Source As String = "source="
@@ -88,10 +88,10 @@ Public Class WelriviaConversie
             ' FilterIndex now holds the filter picked in the open dialog, not the file's
             ' extension, and that choice sets the direction.
             If (openFile.FilterIndex = 2) Then
-                With saveHxb
-                    saveHxb.Filter = "HBX files(*.hbx)|*.hbx"
-                    If saveHxb.ShowDialog = DialogResult.OK Then
-                        saveHbx = saveHxb.FileName
+                With saveHbxDialog
+                    saveHbxDialog.Filter = "HBX files(*.hbx)|*.hbx"
+                    If saveHbxDialog.ShowDialog = DialogResult.OK Then
+                        saveHbx = saveHbxDialog.FileName
                     End If
                 End With
             End If
@@ -160,7 +160,7 @@ Public Class WelriviaConversie
         Dim parentXmlElem As XmlElement
         Dim lastepxml As XmlElement
         Dim childXmlElem As XmlElement
-        Dim Convert As Boolean = False
+        Dim isGroup As Boolean = False
 
         Dim hbxHead = xmlDoc.CreateXmlDeclaration("1.0", "utf-8", Nothing)
         xmlDoc.InsertBefore(hbxHead, xmlDoc.DocumentElement)
@@ -179,7 +179,7 @@ Public Class WelriviaConversie
                 If Char_Read = ">" Or Char_Read = " " Then
 
                     If Char_Read = ">" Then
-                        Convert = True
+                        isGroup = True
                     End If
 
                 ElseIf Asc(Char_Read) = 9 Then
@@ -187,9 +187,9 @@ Public Class WelriviaConversie
                     parentXmlElem = xmlDoc.CreateElement(Node_Name)
 
                     'Falls der Elemente Type auf einfaches Array gesetzt'
-                    If Convert = True Then
+                    If isGroup = True Then
                         parentXmlElem.SetAttribute("type", "C")
-                        Convert = False
+                        isGroup = False
 
                     End If
 
@@ -228,7 +228,7 @@ Public Class WelriviaConversie
                 ElseIf Char_Read = ">" Then
                     ' A NUL gathered before '>' or '<' is discarded because Node_Name is reset
                     ' here.
-                    Convert = True
+                    isGroup = True
                     Node_Name = ""
                     Cd_Status = 3
 
@@ -279,9 +279,9 @@ Public Class WelriviaConversie
 
                         ' State 3 is entered only through '>', so every nested group gets
                         ' type="C".
-                        If Convert = True Then
+                        If isGroup = True Then
                             childXmlElem.SetAttribute("type", "C")
-                            Convert = False
+                            isGroup = False
 
                         End If
 
