@@ -16,9 +16,9 @@ Class WsClient
     Protected Overrides Function GetWebRequest(ByVal url As Uri) As WebRequest
         Dim oRequest As WebRequest
 
-        oRequest = WebRequest.Create(url)
+        oRequest = MyBase.GetWebRequest(url)
 
-        oRequest.Credentials = CredentialCache.DefaultCredentials
+        If oRequest.Credentials Is Nothing Then oRequest.Credentials = CredentialCache.DefaultCredentials
 
 
         ' Every SOAP call made through this client passes here, so each request carries the
