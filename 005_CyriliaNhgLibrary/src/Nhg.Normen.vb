@@ -316,11 +316,11 @@ Partial Public Class Nhg
             & Bd_MaxKosten.ToString("#,#0") & ",-;", om_Melding)
         End If
 
-        ' For these financing codes the income-based maximum is replaced by
+        ' For these financing codes the income-based maximum is capped at
         ' Bd_MaxKostenOversluitenVerruimdeNorm, although the trigger still compares against
         ' Bd_MaxKosten.
         If Array.IndexOf({3, 4, 9, 5, 6, 7, 8}, CInt(_Cd_Financiering)) > -1 Then
-            If Bd_MaxHypotheekVoorstel(1) > Bd_MaxKosten Then Bd_MaxHypotheekVoorstel(1) = Bd_MaxKostenOversluitenVerruimdeNorm
+            If Bd_MaxHypotheekVoorstel(1) > Bd_MaxKosten Then Bd_MaxHypotheekVoorstel(1) = Min(Bd_MaxHypotheekVoorstel(1), Bd_MaxKostenOversluitenVerruimdeNorm)
         Else
             If Bd_MaxHypotheekVoorstel(1) > Bd_MaxKosten Then Bd_MaxHypotheekVoorstel(1) = Bd_MaxKosten
         End If

@@ -98,6 +98,11 @@ Public Class NhgTests
         ' The lower of price and valuation, capped with NHG; the market value without NHG.
         Assert.Equal({435000.0, 470000.0, 470000.0}, {nhg.GetMaxHypotheekMarktwaardeNHG(), nhg.GetMaxHypotheekMarktwaarde(), nhg.GetMaxHypotheekOnderpandGhf()})
         Assert.Equal({435000.0, 435000.0, 1525.0}, {nhg.Bd_MaxKosten, nhg.Bd_MaxHypotheekPand(False, 470000), nhg.Bd_BorgtochtProvisie(250000)})
+        ' Refinancing (cd_financiering 3) with energy-saving work: an income maximum above the cost limit stays below the wider limit of 450000.
+        nhg.InitializeAdvies(Advies("<cd_financiering>3</cd_financiering><bd_gewenstehypotheek>470000</bd_gewenstehypotheek>" & Deel(470000, "4,5"), Aanvrager(Maanden(9400)), "<bd_vov>500000</bd_vov><bd_marktwaarde>500000</bd_marktwaarde><bd_meerwerkebv>15000</bd_meerwerkebv>"))
+        Dim melding As String = ""
+        nhg.CheckAcceptatienormen(melding)
+        Assert.Contains("- Maximale hypotheek € " & Math.Round((9400 * 0.235 - 500 / 12) * AF + 9000).ToString("#,#0") & ";", melding)
     End Sub
 
     <Fact>
