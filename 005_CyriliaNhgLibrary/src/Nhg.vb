@@ -514,13 +514,13 @@ Partial Public Class Nhg
                 Dim mndVan As Integer = IIf(mnd = _LooptijdJrToets * 12, _LooptijdMnd, mnd) - mnd_MinimumWerkelijkeRuimte
                 ' The last period ends at _LooptijdMnd rather than at the last test month, so
                 ' its end follows the loan term.
-                Dim mndTotMet As Integer = IIf(mnd = _LooptijdJrToets * 12, _LooptijdMnd, mnd)
+                Dim mndTotMet As Integer = IIf(mnd = _LooptijdJrToets * 12, _LooptijdMnd, mnd - 1)
 
                 Dim WerkelijkeMaandlastEnRuimte As New WerkelijkeMaandlastEnRuimteStructure
                 With WerkelijkeMaandlastEnRuimte
                     ' The first period starts at month 1 because mnd_MinimumWerkelijkeRuimte
-                    ' starts at 0. Each later period starts at the month that closed the
-                    ' previous one and carries the values read in that month.
+                    ' starts at 0. Each later period starts at the change month after the
+                    ' previous one closed and carries the values read in that month.
                     .Mnd_Van = Max(mnd_MinimumWerkelijkeRuimte, 1)
                     .Mnd_TotMet = mndTotMet
                     .Bd_ToegestaneMaandlast = first_ToegestaneMaandlast
@@ -532,7 +532,7 @@ Partial Public Class Nhg
                     .Bd_RuimteFictMaandlast = _Bd_RuimteToegestaneMaandlast(.Mnd_Van)
                 End With
                 _WerkelijkeMaandlastEnRuimteList.Add(WerkelijkeMaandlastEnRuimte)
-                ' The values at the closing month become the start values of the next period.
+                ' The values at the change month become the start values of the next period.
                 first_WerkelijkeMaandlast = _Bd_WerkelijkeMaandlast(mnd) + _Bd_WlBox3Correctie(mnd)
                 first_WerkelijkeRuimte = WerkelijkeRuimte(mnd)
                 first_WerkelijkeRuimteNietAfgetopt = WerkelijkeRuimteNietAfgetopt(mnd)

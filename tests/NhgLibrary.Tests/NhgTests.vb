@@ -268,6 +268,15 @@ Public Class NhgTests
         nhg.Get_WerkelijkeMaandlastEnRuimte(0, van, tm, fictief, werkelijk, ruimte)
         Assert.Equal({250000 / AF, 1200, allowed - 1200}, {fictief, werkelijk, ruimte}, New CentComparer())
         Assert.Equal(250000 + (allowed - 1200) * 12 / 0.045, nhg.Bd_MaximaleHypotheekWerkelijkeMaandlast, 0.01)
+        ' Costs that rise in month 61 close the first period at month 60.
+        nhg.InitializeAdvies(Advies(Deel(250000, "4,5") & "<werkelijkemaandlast>" & Maanden(1200, 1, 60) & Maanden(1500, 61, 360) & "</werkelijkemaandlast>", Aanvrager(Maanden(5000))))
+        nhg.In_WerkelijkeMaandlastToets = True
+        nhg.GetMaxHypotheek(4.5F)
+        Assert.Equal(2, nhg.GetAn_WerkelijkeMaandlastEnRuimte())
+        Dim tm2 As Short
+        nhg.Get_WerkelijkeMaandlastEnRuimte(0, van, tm, fictief, werkelijk, ruimte)
+        nhg.Get_WerkelijkeMaandlastEnRuimte(1, van, tm2, fictief, werkelijk, ruimte)
+        Assert.Equal({60S, 61S, 360S}, {tm, van, tm2})
     End Sub
 
     <Fact>
