@@ -43,7 +43,11 @@ Friend Module XmlFunctions
 	Public Sub Write_NodeAsString(ByRef xParent As System.Xml.XmlElement, ByVal om_NodeName As String, ByVal value As String)
 		Dim xElement As System.Xml.XmlElement = xParent.SelectSingleNode(om_NodeName)
 		If xElement IsNot Nothing Then
-			xElement.InnerText = value
+			If xElement.GetAttribute("base64") = "J" Then
+				xElement.InnerText = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(value))
+			Else
+				xElement.InnerText = value
+			End If
 		End If
 	End Sub
 
