@@ -193,15 +193,21 @@ Imports System.Runtime.InteropServices
 
         ' Bitmap-afbeelding met juiste afmetingen maken '
         Pic = New System.Drawing.Bitmap(Grootte.Width, Grootte.Height)
+        Try
+            ' Grafische omgeving uit bitmap maken '
+            Scherm = System.Drawing.Graphics.FromImage(Pic)
+            Try
+                ' Kopiëren van het beeldscherm '
+                Scherm.CopyFromScreen(0, 0, 0, 0, Grootte)
+            Finally
+                Scherm.Dispose()
+            End Try
 
-        ' Grafische omgeving uit bitmap maken '
-        Scherm = System.Drawing.Graphics.FromImage(Pic)
-
-        ' Kopiëren van het beeldscherm '
-        Scherm.CopyFromScreen(0, 0, 0, 0, Grootte)
-
-        ' Pic opslaan als een JPEG-bestand '
-        Pic.Save(Om_Savefile, System.Drawing.Imaging.ImageFormat.Jpeg)
+            ' Pic opslaan als een JPEG-bestand '
+            Pic.Save(Om_Savefile, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Finally
+            Pic.Dispose()
+        End Try
     End Sub
 
     Public Function GetOSVersion() As String Implements IApplicationError.GetOSVersion
