@@ -106,6 +106,7 @@ Public Class WelriviaConversie
             Else
                 myReader = File.OpenText(sourceFile)
                 Read_File = myReader.ReadToEnd()
+                myReader.Close()
             End If
         End If
 
@@ -114,7 +115,7 @@ Public Class WelriviaConversie
             HBXToXML()
         Else
             'Umwandeln des Xml Files in die Interne Hbx Files'
-            XMLToHBX(saveHbx, sourceFile)
+            If saveHbx <> "" Then XMLToHBX(saveHbx, sourceFile)
         End If
 
         'Falls nur umgewandelt werden soll muss ein Zielort gesetzt werden'
@@ -137,7 +138,7 @@ Public Class WelriviaConversie
                 End If
             End If
             ' Only the HBX-to-XML path saves here; XMLToHBX writes its own output.
-            xmlDoc.Save(saveFile)
+            If saveFile <> "" Then xmlDoc.Save(saveFile)
         End If
     End Sub
 
