@@ -183,11 +183,12 @@ Imports System.Runtime.InteropServices
 	End Sub
 
 	Public Sub ShowError() Implements IApplicationError.ShowError
-		Dim ErrorBox As New frmError
-		' The form reads this object in its Load event, which ShowDialog raises, so AppError has
-		' to be set first. ShowDialog blocks until the user closes the dialog.
-		ErrorBox.AppError = Me
-		ErrorBox.ShowDialog()
+		Using ErrorBox As New frmError
+			' The form reads this object in its Load event, which ShowDialog raises, so AppError has
+			' to be set first. ShowDialog blocks until the user closes the dialog.
+			ErrorBox.AppError = Me
+			ErrorBox.ShowDialog()
+		End Using
 	End Sub
 
 	''''
@@ -216,11 +217,13 @@ Imports System.Runtime.InteropServices
 		' Only the primary screen is captured, from its top-left corner. A 1920 x 1080 screen
 		' gives a bitmap of that size.
 		Dim ScreenSize As Size = My.Computer.Screen.Bounds.Size
-		Dim Screengrab As New Bitmap(ScreenSize.Width, ScreenSize.Height)
-		Dim GrafObj As Graphics = Graphics.FromImage(Screengrab)
-		GrafObj.CopyFromScreen(0, 0, 0, 0, ScreenSize)
-		' Always saved as JPEG, whatever extension the file name has.
-		Screengrab.Save(Om_Savefile, System.Drawing.Imaging.ImageFormat.Jpeg)
+		Using Screengrab As New Bitmap(ScreenSize.Width, ScreenSize.Height)
+			Using GrafObj As Graphics = Graphics.FromImage(Screengrab)
+				GrafObj.CopyFromScreen(0, 0, 0, 0, ScreenSize)
+			End Using
+			' Always saved as JPEG, whatever extension the file name has.
+			Screengrab.Save(Om_Savefile, System.Drawing.Imaging.ImageFormat.Jpeg)
+		End Using
 	End Sub
 
 	''''
