@@ -119,77 +119,80 @@ Public Class RenteInserter
             "Data Source=" & om_DBPath & "Rentebox.mdb" + _
             ";Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER;")
         _RenteConnection.Open()
-        WriteToLog("Connectie naar rentebox.mdb is open.", ENUM_LogLevel.E_llInformation)
+        Try
+            WriteToLog("Connectie naar rentebox.mdb is open.", ENUM_LogLevel.E_llInformation)
 
-        'Lees de xml-fil
-        Dim XMLdoc As New Xml.XmlDocument
-        XMLdoc.Load(om_XMLDoc)
+            'Lees de xml-fil
+            Dim XMLdoc As New Xml.XmlDocument
+            XMLdoc.Load(om_XMLDoc)
 
-        Dim cd_Mij As String
-        Dim i As Integer
-        Dim om_Mij As String
-        Dim versie As String
-        Dim om_VersieTag As String = ""
+            Dim cd_Mij As String
+            Dim i As Integer
+            Dim om_Mij As String
+            Dim versie As String
+            Dim om_VersieTag As String = ""
 
-        If XMLdoc.DocumentElement Is Nothing Then
-            Throw New Exception("Het opgegeven bestand heeft geen geldige XML-opmaak")
-        End If
+            If XMLdoc.DocumentElement Is Nothing Then
+                Throw New Exception("Het opgegeven bestand heeft geen geldige XML-opmaak")
+            End If
 
-        'Selecteer alle maatschappijen
-        nl_maatschappijen = XMLdoc.SelectNodes("//maatschappij")
+            'Selecteer alle maatschappijen
+            nl_maatschappijen = XMLdoc.SelectNodes("//maatschappij")
 
-        'Haal de maatschappijcode, de omschrijving en het versienummer op
-        If Not nl_maatschappijen Is Nothing Then
-            WriteToLog("Aantal maatschappijen in rentebestand: " & nl_maatschappijen.Count, ENUM_LogLevel.E_llVerbose)
-            For i = 0 To (nl_maatschappijen.Count - 1)
-                cd_Mij = ""
-                om_Mij = ""
-                versie = ""
+            'Haal de maatschappijcode, de omschrijving en het versienummer op
+            If Not nl_maatschappijen Is Nothing Then
+                WriteToLog("Aantal maatschappijen in rentebestand: " & nl_maatschappijen.Count, ENUM_LogLevel.E_llVerbose)
+                For i = 0 To (nl_maatschappijen.Count - 1)
+                    cd_Mij = ""
+                    om_Mij = ""
+                    versie = ""
 
-                'Verwerk alle maatschappij-tags
-                For Each nd_XmlNode In nl_maatschappijen(i).ChildNodes
+                    'Verwerk alle maatschappij-tags
+                    For Each nd_XmlNode In nl_maatschappijen(i).ChildNodes
 
-                    om_VersieTag = nd_XmlNode.Name
+                        om_VersieTag = nd_XmlNode.Name
 
-                    Select Case om_VersieTag
-                        Case "versienummer"
-                            'Digitaal versienummer
-                            versie = ReadVersie(nd_XmlNode)
+                        Select Case om_VersieTag
+                            Case "versienummer"
+                                'Digitaal versienummer
+                                versie = ReadVersie(nd_XmlNode)
 
-                        Case "om_naam"
-                            'Omschrijving huidige maatschappij
-                            om_Mij = nd_XmlNode.InnerText
+                            Case "om_naam"
+                                'Omschrijving huidige maatschappij
+                                om_Mij = nd_XmlNode.InnerText
 
-                        Case "cd_hdn"
-                            'Maatschappijcode huidige maatschappij (alleen letters, cijfers en _ in tabelnamen)
-                            cd_Mij = New String(nd_XmlNode.InnerText.Where(Function(ch) Char.IsLetterOrDigit(ch) OrElse ch = "_"c).ToArray())
+                            Case "cd_hdn"
+                                'Maatschappijcode huidige maatschappij (alleen letters, cijfers en _ in tabelnamen)
+                                cd_Mij = New String(nd_XmlNode.InnerText.Where(Function(ch) Char.IsLetterOrDigit(ch) OrElse ch = "_"c).ToArray())
 
-                            'Controleer de versie
-                            If CompareVersie(versie, cd_Mij) Then
-                                'Versie is gelijk, dan geen import voor deze maatschappij
-                                Exit For
-                            End If
+                                'Controleer de versie
+                                If CompareVersie(versie, cd_Mij) Then
+                                    'Versie is gelijk, dan geen import voor deze maatschappij
+                                    Exit For
+                                End If
 
-                            'Een nieuw versienummer, dup. de renteback-insert
-                            'Maak de tabellen aan
-                            Create_Tabellen(cd_Mij)
+                                'Een nieuw versienummer, dup. de renteback-insert
+                                'Maak de tabellen aan
+                                Create_Tabellen(cd_Mij)
 
-                            'Insert de versiedatum
-                            Insert_Versie(versie, cd_Mij)
+                                'Insert de versiedatum
+                                Insert_Versie(versie, cd_Mij)
 
-                        Case "labels"
-                            'Lees de labels in
-                            ReadLabels(nd_XmlNode, cd_Mij)
-                    End Select
+                            Case "labels"
+                                'Lees de labels in
+                                ReadLabels(nd_XmlNode, cd_Mij)
+                        End Select
+                    Next
                 Next
-            Next
-        End If
+            End If
 
-        nl_maatschappijen = Nothing
-        XMLdoc = Nothing
+            nl_maatschappijen = Nothing
+            XMLdoc = Nothing
 
-        _RenteConnection.Close()
-        _RenteConnection = Nothing
+        Finally
+            _RenteConnection.Close()
+            _RenteConnection = Nothing
+        End Try
     End Sub
 
 #End Region
@@ -580,8 +583,8 @@ Public Class RenteInserter
         nl_XmlNodeList = renteElement.SelectNodes("renteperiode//executie//pc_executie")
         For count = 0 To (nl_XmlNodeList.Count - 1)
             ExecuutieBestaat = False
-            ' Text that does not parse leaves 0, which falls into the 0 band.
-            Double.TryParse(nl_XmlNodeList(count).InnerText, Pc_Executie)
+            ' Parsed as in ReadXmlDouble: non-numeric text gives -1 and empty text gives 0.
+            Pc_Executie = ReadXmlDouble(CType(nl_XmlNodeList(count), XmlElement))
 
             If rv_CountExecuties Then
                 For i = 0 To _Pc_ExecTot.GetUpperBound(0)
@@ -875,7 +878,7 @@ Public Class RenteInserter
         Dim x As Integer
 
         For x = 0 To _Pc_ExecTot.GetUpperBound(0)
-            If _Pc_ExecTot(x) = pc_ExecutieTot Then
+            If CSng(_Pc_ExecTot(x)) = pc_ExecutieTot Then
                 'Retourneer het veld
                 Return _Pc_ExecVan(x)
             End If

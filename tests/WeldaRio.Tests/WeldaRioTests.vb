@@ -216,6 +216,7 @@ Public Class WeldaRioTests
             "<rentesoort><om_naam>Vast</om_naam><cd_hdn>1</cd_hdn></rentesoort><renteperiode><an_mnd_vast>120</an_mnd_vast><an_mnd_bedenk>0</an_mnd_bedenk>" &
             "<marktwaarde><dt_ingang>2024-03-15</dt_ingang><pc_rente>3,35</pc_rente><pc_renteplafond>0,1</pc_renteplafond><pc_rentebodem>0,05</pc_rentebodem><pc_marktwaarde_tot_en_met>80</pc_marktwaarde_tot_en_met><in_nhg>nee</in_nhg></marktwaarde>" &
             "<marktwaarde><dt_ingang>2024-03-15</dt_ingang><pc_rente>3,5</pc_rente><pc_renteplafond>0,2</pc_renteplafond><pc_rentebodem>0,1</pc_rentebodem><pc_marktwaarde_tot_en_met>90</pc_marktwaarde_tot_en_met><in_nhg>nee</in_nhg></marktwaarde>" &
+            "<executie><dt_ingang>2024-03-15</dt_ingang><pc_rente>3,6</pc_rente><pc_executie>40</pc_executie></executie><executie><dt_ingang>2024-03-15</dt_ingang><pc_rente>3,7</pc_rente><pc_executie>62,3</pc_executie></executie>" &
             "</renteperiode></rente></hypotheek></labels></maatschappij></rentebox>")
         File.WriteAllBytes(Path.Combine(Data, "Rentebox.mdb"), {})
         Dim melding = ""
@@ -230,6 +231,10 @@ Public Class WeldaRioTests
         rentebox.GetRentePc("AB", 1, 10, 1, 0, 0, 1, 120, 0, 0, boven, onder, rente, -32767, 80, 0)
         Assert.Equal(3.35F, rente)
         Assert.Equal(#3/15/2024#, rentebox.GetDt_IngangArrangement("AB", 1))
+        ' The execution band up to 62.3 starts where the band up to 40 ends.
+        Dim lijst As New Xml.XmlDocument
+        lijst.LoadXml(rentebox.GetRentes({"AB"}, 0, 1, 120, 0, 0))
+        Assert.Equal("40", lijst.SelectSingleNode("/rentes/rente[pc_maxexecutie='62.3']/pc_minexecutie").InnerText)
     End Sub
 
 End Class
