@@ -39,7 +39,7 @@ Friend Class frmError
 		Else
 			Key = CStr(Microsoft.Win32.Registry.GetValue(Microsoft.Win32.Registry.LocalMachine.ToString & "\Software\Welrivia", "Databasedir", ""))
 		End If
-		Filename = Key & "\Error" & Format(Now, "yyyyMMdd_hhmmss") & ".log"
+		Filename = Key & "\Error" & Format(Now, "yyyyMMdd_HHmmss") & ".log"
 		Dim iFN As Short = CShort(FreeFile())
 		' OpenMode.Output creates the file, or overwrites one with the same name.
 		FileOpen(iFN, Filename, OpenMode.Output)
@@ -59,9 +59,10 @@ Friend Class frmError
 	End Sub
 
 	Private Sub cmdShowStack_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShowStack.Click
-		Dim ErrorStack As New frmErrorStack
-		ErrorStack.AppError = m_Error
-		ErrorStack.ShowDialog()
+		Using ErrorStack As New frmErrorStack
+			ErrorStack.AppError = m_Error
+			ErrorStack.ShowDialog()
+		End Using
 	End Sub
 
 	Private Sub frmError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
