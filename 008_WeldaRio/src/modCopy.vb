@@ -81,7 +81,7 @@ Public Module modCopy
                 meldingTekst, _
                 "Briralia Copytool", _
                 messageboxButton, _
-                MessageBoxIcon.Warning _
+                messageboxIcon _
             )
             meldingResult = (messageboxResult = Windows.Forms.DialogResult.OK Or _
                                    messageboxResult = Windows.Forms.DialogResult.Yes)
