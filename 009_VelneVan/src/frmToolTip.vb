@@ -30,24 +30,26 @@ Public Class frmToolTip
             Case 4
                 Me.Location = New Point(iWidth - 217, iHeight - 52.8)
             Case 5
-                Me.Location = New Point(iWidth - 217, iHeight - 79.2)
+                Me.Location = New Point(iWidth - 217, iHeight - 66)
             Case 6
-                Me.Location = New Point(iWidth - 217, iHeight - 92.4)
+                Me.Location = New Point(iWidth - 217, iHeight - 79.2)
             Case 7
-                Me.Location = New Point(iWidth - 217, iHeight - 105.2)
+                Me.Location = New Point(iWidth - 217, iHeight - 92.4)
             Case 8
-                Me.Location = New Point(iWidth - 217, iHeight - 118.8)
+                Me.Location = New Point(iWidth - 217, iHeight - 105.2)
             Case 9
-                Me.Location = New Point(iWidth - 217, iHeight - 132)
+                Me.Location = New Point(iWidth - 217, iHeight - 118.8)
             Case 10
-                Me.Location = New Point(iWidth - 217, iHeight - 145)
+                Me.Location = New Point(iWidth - 217, iHeight - 132)
             Case 11
-                Me.Location = New Point(iWidth - 217, iHeight - 158.4)
+                Me.Location = New Point(iWidth - 217, iHeight - 145)
             Case 12
-                Me.Location = New Point(iWidth - 217, iHeight - 171.6)
+                Me.Location = New Point(iWidth - 217, iHeight - 158.4)
             Case 13
-                Me.Location = New Point(iWidth - 217, iHeight - 184.8)
+                Me.Location = New Point(iWidth - 217, iHeight - 171.6)
             Case 14
+                Me.Location = New Point(iWidth - 217, iHeight - 184.8)
+            Case 15
                 ' At 198 up, the 168 px high form ends 30 px above the screen bottom.
                 Me.Location = New Point(iWidth - 217, iHeight - 198)
         End Select
@@ -55,7 +57,7 @@ Public Class frmToolTip
         m_Id += 1
 
         ' Resetting to 0 lets TimerClose, which shares m_Id, run its steps from the first.
-        If m_Id = 15 Then
+        If m_Id = 16 Then
             m_Id = 0
 
             Me.TimerOpen.Stop()
@@ -94,21 +96,23 @@ Public Class frmToolTip
             Case 10
                 Me.Location = New Point(iWidth - 217, iHeight - 79.2)
             Case 11
-                Me.Location = New Point(iWidth - 217, iHeight - 52.8)
+                Me.Location = New Point(iWidth - 217, iHeight - 66)
             Case 12
-                Me.Location = New Point(iWidth - 217, iHeight - 39.6)
+                Me.Location = New Point(iWidth - 217, iHeight - 52.8)
             Case 13
-                Me.Location = New Point(iWidth - 217, iHeight - 26.4)
+                Me.Location = New Point(iWidth - 217, iHeight - 39.6)
             Case 14
-                Me.Location = New Point(iWidth - 217, iHeight - 13.2)
+                Me.Location = New Point(iWidth - 217, iHeight - 26.4)
             Case 15
+                Me.Location = New Point(iWidth - 217, iHeight - 13.2)
+            Case 16
                 Me.Location = New Point(iWidth - 217, iHeight - 0)
         End Select
 
         m_Id += 1
 
-        ' Step 15 puts the top at the screen bottom, so the form closes out of sight.
-        If m_Id = 16 Then
+        ' Step 16 puts the top at the screen bottom, so the form closes out of sight.
+        If m_Id = 17 Then
             m_Id = 0
             Me.Close()
             Me.TimerClose.Stop()
