@@ -625,6 +625,7 @@ Rentebox_klaar:
         Try
             ' Structuur bouwen voor de te downloaden files
             m_colDownloadFiles = New Collection
+            m_In_VelneVan = False
 
             For Each ServerFile In m_colServerFiles
                 System.Windows.Forms.Application.DoEvents()
@@ -849,6 +850,7 @@ Rentebox_klaar:
 
         Catch ex As Exception
             Get_Versie = "0.0.0.0"
+            If m_DbTabel IsNot Nothing Then m_DbTabel.Close()
         End Try
     End Function
 
@@ -863,19 +865,22 @@ Rentebox_klaar:
         Get_SqlVersie = ""
         ' Windows authentication uses SSPI. Otherwise a fixed SQL login is used.
         SqlConnection.ConnectionString = IIf(m_In_WindowsAuthenticatie, "Integrated Security=SSPI;", "Persist Security Info=True;Password=<SQL_PASSWORD>;User ID=welrivia_sql;") & "Initial Catalog=" & m_DatabaseName & ";Data Source=" & m_SqlServerName
-        SqlConnection.Open()
+        Try
+            SqlConnection.Open()
 
-        Sql = "SELECT * FROM VERSIE"
-        DbCommand = New Data.SqlClient.SqlCommand(Sql, SqlConnection)
-        Reader = DbCommand.ExecuteReader
+            Sql = "SELECT * FROM VERSIE"
+            DbCommand = New Data.SqlClient.SqlCommand(Sql, SqlConnection)
+            Reader = DbCommand.ExecuteReader
 
-        While Reader.Read()
-            Get_SqlVersie = Reader.Item("Ver_Nr")
-        End While
+            While Reader.Read()
+                Get_SqlVersie = Reader.Item("Ver_Nr")
+            End While
 
-        ' Sluiten database
-        DbCommand.Connection.Close()
-        SqlConnection.Close()
+            ' Sluiten database
+            DbCommand.Connection.Close()
+        Finally
+            SqlConnection.Close()
+        End Try
 
     End Function
 
