@@ -15,7 +15,7 @@ Partial Public Class Tarieven
                 Return a
             End If
         Next a
-        Return 0
+        Return -1
     End Function
 
 

@@ -101,6 +101,8 @@ Public Class TarievenTests
         Assert.Equal({1, 2, 10}, {Tarieven.GetFondsNr("AB", 10, "mix"), Tarieven.GetFondsNrByCode("AB", 10, "aan"), Tarieven.GetPunten("AB", 1, 2)})
         Assert.Equal({50.0F, 15.0F, 25.0F, 0.6F, 7.5F}, {Tarieven.Pc_BeleggingMix(1), Tarieven.Pc_ValutaRisicoMix(1), Tarieven.Pc_ValutaRisicoAandelen(2), Tarieven.Pc_Verkoopkosten(2), Tarieven.Pc_VoorbeeldRendement(2)})
         Assert.Equal(7.0, Tarieven.Pc_GemRendement("Offensief"))
+        ' GetFondsId gives the zero-based index, and -1 for a code that no fund has.
+        Assert.Equal({1, -1}, {Tarieven.GetFondsId("AB", "AAN"), Tarieven.GetFondsId("AB", "XYZ")})
     End Sub
 
     <Fact>
