@@ -123,7 +123,6 @@ Public Class WelriviaConversie
             If (sourceFile = Nothing) Then
 
             Else
-                myReader.Close()
                 myReader = Nothing
             End If
 

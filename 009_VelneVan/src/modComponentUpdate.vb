@@ -875,10 +875,8 @@ Rentebox_klaar:
             While Reader.Read()
                 Get_SqlVersie = Reader.Item("Ver_Nr")
             End While
-
-            ' Sluiten database
-            DbCommand.Connection.Close()
         Finally
+            ' Sluiten database
             SqlConnection.Close()
         End Try
 
