@@ -774,6 +774,7 @@ Partial Public Class Tarieven
                 ' each flag. an_Km is a Byte, so it ranges from 0 to 255.
                 If in_OvVerkl = _Reiskosten(index).In_Ov And an_Km >= _Reiskosten(index).An_KmVan Then
                     Bd_Reiskosten = _Reiskosten(index).Bd
+                    Exit Do
                 Else
                     index -= 1
                 End If

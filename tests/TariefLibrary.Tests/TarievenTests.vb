@@ -106,6 +106,16 @@ Public Class TarievenTests
     End Sub
 
     <Fact>
+    Public Sub Bd_Reiskosten_TakesTheHighestStartDistanceReachedAlsoWhenItGrantsNothing()
+        Execute("INSERT INTO Tbl_Reiskosten VALUES (2024, FALSE, 0, 0);")
+        Tarieven.ReadFromDatabase()
+        Assert.Equal({500.0, 800.0, 400.0}, {Tarieven.Bd_Reiskosten(False, 12), Tarieven.Bd_Reiskosten(False, 40), Tarieven.Bd_Reiskosten(True, 10)})
+        Dim shortDistance = Threading.Tasks.Task.Run(Function() Tarieven.Bd_Reiskosten(False, 5))
+        Assert.True(shortDistance.Wait(10000))
+        Assert.Equal(0.0, shortDistance.Result)
+    End Sub
+
+    <Fact>
     Public Sub Bd_OuderenToeslag_TakesTheBandTheIncomeReachesIncludingTheLowest()
         Assert.Equal(150.0, Tarieven.Bd_OuderenToeslag(False, 10000, 0, 10000))
         Assert.Equal(100.0, Tarieven.Bd_OuderenToeslag(False, 20000, 0, 10000))
