@@ -86,9 +86,9 @@ namespace Stubs
                     if (!sessions.TryGetValue(Convert.ToBase64String(Convert.FromBase64String(args["sessionKey"])), out licCode) ||
                         !path.StartsWith(licCode + "\\")) return Error(op, "Ongeldige sessiesleutel voor " + path + ".");
                     if (!documents.TryGetValue(path, out file)) return Error(op, "Bestand niet gevonden: " + path + ".");
-                    string name = "/files/" + Guid.NewGuid().ToString("N");
+                    string name = "/files?id=" + Guid.NewGuid().ToString("N") + "&name=" + args["fileName"];
                     downloads[name] = file;
-                    content = BaseUrl.TrimEnd('/') + name;
+                    content = SecurityElement.Escape(BaseUrl.TrimEnd('/') + name);
                     break;
                 default:
                     throw new NotSupportedException("not served by this stand-in");

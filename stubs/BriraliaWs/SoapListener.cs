@@ -58,7 +58,7 @@ namespace Stubs
             byte[] body;
             if (context.Request.HttpMethod != "POST")
             {
-                body = Get(context.Request.Url.AbsolutePath);
+                body = Get(context.Request.Url.PathAndQuery);
                 if (body == null) response.StatusCode = 404;
             }
             else
@@ -93,7 +93,7 @@ namespace Stubs
         // The operation's result text, or null for a void operation.
         protected abstract string Handle(string op, Dictionary<string, string> args, HttpListenerRequest request);
 
-        // The body of a plain GET, or null for 404.
+        // The body of a plain GET of this path and query, or null for 404.
         protected virtual byte[] Get(string path) { return null; }
     }
 }

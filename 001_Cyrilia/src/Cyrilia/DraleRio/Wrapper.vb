@@ -429,9 +429,9 @@ Public Class Wrapper : Implements IWrapper
 
                 myXmlDocument.LoadXml(om_ResultaatXml)
 
-                ' The root here is the Content element copied by ProcessResult, and its inner
-                ' markup is taken as the download URL.
-                client.DownloadFile(New System.Uri(myXmlDocument.DocumentElement.InnerXml), om_Doelmap & "\" & om_DocumentId & ".zip")
+                ' The root here is the Content element copied by ProcessResult, and its text is
+                ' taken as the download URL.
+                client.DownloadFile(New System.Uri(myXmlDocument.DocumentElement.InnerText), om_Doelmap & "\" & om_DocumentId & ".zip")
             End If
 
             Return Succes
