@@ -296,7 +296,7 @@ Partial Public Class Nhg
             Return 0
         ElseIf Anv_Id < 0 Or Anv_Id > _Bd_MaandlastKredieten.GetUpperBound(0) Then
             Return 0
-        ElseIf Jr < 1 Or Jr > _Bd_MaandlastKredieten.GetUpperBound(1) Then
+        ElseIf Jr < 1 Or Jr * 12 > _Bd_MaandlastKredieten.GetUpperBound(1) Then
             Return 0
         Else
             Dim BdRet As Double = 0

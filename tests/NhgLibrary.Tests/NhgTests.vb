@@ -148,7 +148,7 @@ Public Class NhgTests
         ' From norm year 2022 a running credit costs 0.75% of its principal a month, here in year 1.
         Dim toetsrente As Single = nhg.CalcToetsrente()
         Assert.Equal(279390.29, nhg.GetMaxHypotheek(toetsrente), 0.01)
-        Assert.Equal({900.0, 0.0}, {CDbl(nhg.GetBd_JaarlastKredieten(0, 1)), CDbl(nhg.GetBd_JaarlastKredieten(0, 2))})
+        Assert.Equal({900.0, 0.0, 0.0}, {CDbl(nhg.GetBd_JaarlastKredieten(0, 1)), CDbl(nhg.GetBd_JaarlastKredieten(0, 2)), CDbl(nhg.GetBd_JaarlastKredieten(0, 11))})
         Dim melding As String = ""
         Assert.False(nhg.CheckAcceptatienormen(melding))
         Assert.Equal("- Maximale hypotheek € 279.390;" & vbCrLf & "- In maand 1 bestaat een tekort van € 104,02 ten opzichte van de toegestane maandlast;" & vbCrLf &
