@@ -174,9 +174,8 @@ Imports System.Runtime.InteropServices
         o_InhoudError = o_InhoudError & "Om_ProduktNaam=" & Om_ProduktNaam & vbNewLine
         o_InhoudError = o_InhoudError & "Om_Project=" & Om_Project & vbNewLine
         o_InhoudError = o_InhoudError & "Om_Source=" & Om_Source & vbNewLine & vbNewLine
-        ' ExceptionInfo must be set before calling this, because StackTrace is read from it
-        ' directly.
-        o_InhoudError = o_InhoudError & "Inhoud errorstack:" & vbNewLine & ExceptionInfo.StackTrace & vbNewLine
+        ' Without ExceptionInfo the errorstack part stays empty.
+        o_InhoudError = o_InhoudError & "Inhoud errorstack:" & vbNewLine & ExceptionInfo?.StackTrace & vbNewLine
 
         Return o_InhoudError
 

@@ -20,7 +20,7 @@ Friend Class frmErrorStack
     Private Sub frmErrorStack_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' AppError must be set before showing, because Load reads the stack trace from it.
-        txtErrorstack.Text = m_Error.ExceptionInfo.StackTrace
+        txtErrorstack.Text = m_Error.ExceptionInfo?.StackTrace
 
     End Sub
 End Class

@@ -207,9 +207,8 @@ Imports System.Runtime.InteropServices
 		ToString = ToString & ("Om_ProduktNaam=" & Om_ProduktNaam & vbCrLf)
 		ToString = ToString & ("Om_Project=" & Om_Project & vbCrLf)
 		ToString = ToString & ("Om_Source=" & Om_Source & vbCrLf & vbCrLf)
-		' ExceptionInfo has to be set before calling; when it is Nothing this line throws a
-		' NullReferenceException.
-		ToString = ToString & ("Inhoud errorstack:" & vbCrLf & ExceptionInfo.StackTrace & vbCrLf)
+		' Without ExceptionInfo the errorstack part stays empty.
+		ToString = ToString & ("Inhoud errorstack:" & vbCrLf & ExceptionInfo?.StackTrace & vbCrLf)
 	End Function
 
 

@@ -7,7 +7,7 @@ Friend Class frmErrorStack
 		End Set
 	End Property
     Private Sub frmErrorStack_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' AppError must be set before the form loads, and its ExceptionInfo must not be Nothing.
-        txtErrorstack.Text = m_Error.ExceptionInfo.StackTrace
+        ' AppError must be set before the form loads; without its ExceptionInfo the box stays empty.
+        txtErrorstack.Text = m_Error.ExceptionInfo?.StackTrace
     End Sub
 End Class

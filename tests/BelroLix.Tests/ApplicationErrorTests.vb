@@ -107,6 +107,10 @@ Public Class ApplicationErrorTests
         Assert.StartsWith("Inhoud errorobject:" & vbNewLine & "Cd_ErrorNiveau=1" & vbNewLine & "Nr_Nummer=53" & vbNewLine, log)
         Assert.Contains("Om_MeldingGebruiker=De offerte kon niet worden berekend." & vbNewLine, log)
         Assert.Contains("Inhoud errorstack:" & vbNewLine & appError.ExceptionInfo.StackTrace, log)
+        ' An error raised without an exception behind it has an empty errorstack.
+        Dim message As New ApplicationError With {.Om_MeldingGebruiker = "Er is geen rentetabel gekozen."}
+        Assert.Contains("Om_MeldingGebruiker=Er is geen rentetabel gekozen." & vbNewLine, message.ToString())
+        Assert.EndsWith("Inhoud errorstack:" & vbNewLine & vbNewLine, message.ToString())
     End Sub
 
 End Class
