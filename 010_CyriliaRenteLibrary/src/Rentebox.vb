@@ -699,7 +699,7 @@ Public Class Rentebox
     ''' <param name="cd_Mij">Afkortingen van de maatschappijen. Dit zijn NIET de namen van de databases.</param>
     ''' <param name="cd_Aflosvorm">Aflosvorm; 0 betekent: niet filteren.</param>
     ''' <param name="cd_Rentesoort">Renteafspraak; 0 betekent: niet filteren.</param>
-    ''' <param name="cd_Bouwtype">Het bouwtype; 0 betekent: niet filteren.</param>
+    ''' <param name="cd_Bouwtype">Het bouwtype; 0 of -32767 betekent: niet filteren.</param>
     ''' <returns>Een XML document met de mogelijke periodes.</returns>
     Function GetRentevastperiodesMeerdere(ByRef cd_Mij As String(), _
                                           Optional ByVal cd_Aflosvorm As Integer = 0, _
@@ -740,7 +740,7 @@ Public Class Rentebox
                         "AND Rente_" & ls & ".Ren_Cd_Soort=Rentesoorten_" & ls & ".Srt_Cd_Rente) " & _
                         "INNER JOIN Hypotheken_" & ls & " ON Hypotheken_" & ls & ".Hyp_Cd_Arrangement=Rente_" & ls & ".Ren_Cd_Arrangement " & _
                         "AND Hypotheken_" & ls & ".Hyp_Cd_Hypvorm=Rente_" & ls & ".Ren_Cd_Hypvorm " & _
-                        "WHERE (Rente_" & ls & ".Ren_Cd_Bouwtype=" & cd_Bouwtype & " OR Rente_" & ls & ".Ren_Cd_Bouwtype=0 OR " & cd_Bouwtype & "=0) " & _
+                        "WHERE (Rente_" & ls & ".Ren_Cd_Bouwtype=" & cd_Bouwtype & " OR Rente_" & ls & ".Ren_Cd_Bouwtype=0 OR " & cd_Bouwtype & "=0 OR " & cd_Bouwtype & "=-32767) " & _
                         "AND (Hypotheken_" & ls & ".Hyp_Cd_Aflosvorm=" & cd_Aflosvorm & " OR " & cd_Aflosvorm & "=0) " & _
                         "AND (Rentesoorten_" & ls & ".Srt_Cd_Rentesoort=" & cd_Rentesoort & " OR " & cd_Rentesoort & "=0) " & _
                         "ORDER BY Rentesoorten_" & ls & ".Srt_Cd_Rentesoort, Rente_" & ls & ".Ren_An_Vast, Rente_" & ls & ".Ren_An_Bedenk, Rente_" & ls & ".Ren_Pc_Bandbreedte"
@@ -937,13 +937,13 @@ Public Class Rentebox
                 Do While .Read
 
                     lfMwTotMet = IIf(IsDBNull(lOleReader.Item("Ren_Pc_MwTotMet")), 0, lOleReader.Item("Ren_Pc_MwTotMet"))
-                    ' A class with Ren_Pc_MwTotMet of 0 has no upper bound, so 999 is returned and
-                    ' the search stops.
-                    If lOleReader.Item("Ren_Pc_MwTotMet") = 0 Then
+                    ' A class with a Ren_Pc_MwTotMet of 0, or none, has no upper bound, so 999 is
+                    ' returned and the search stops.
+                    If lfMwTotMet = 0 Then
                         lfOutput = 999
                         Exit Do
                     Else
-                        lfOutput = Math.Max(lOleReader.Item("Ren_Pc_MwTotMet"), lfOutput)
+                        lfOutput = Math.Max(lfMwTotMet, lfOutput)
                     End If
 
                 Loop

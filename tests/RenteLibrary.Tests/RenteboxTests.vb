@@ -13,7 +13,7 @@ Public Class RenteboxTests
         "INSERT INTO Hypotheken_DL VALUES (3, 20, 'Lineair', 3);" &
         "INSERT INTO Rentesoorten_DL VALUES (2, 1, 'Rentevast', 1, 'R10'), (2, 2, 'Variabel', 3, 'V'), (2, 4, 'Overbrugging', 0, 'O');" &
         "INSERT INTO Rente_DL VALUES (3,20,1,2,0,120,0,0,0,100,FALSE,0,0,FALSE,0.2,0.1,4.1), (3,20,1,2,0,120,0,0,100,125,FALSE,0,0,FALSE,0.2,0.1,4.3), " &
-        "(3,20,2,2,0,1,0,0,0,0,FALSE,0,0,FALSE,0,0,5), (3,20,4,2,0,12,0,0,0,0,FALSE,0,0,FALSE,0,0,6);"
+        "(3,20,2,2,0,1,0,0,0,0,FALSE,0,0,FALSE,0,0,5), (3,20,4,2,0,12,0,0,0,0,FALSE,0,0,FALSE,0,0,6), (3,20,1,2,2,60,0,0,0,100,FALSE,0,0,FALSE,0.2,0.1,3.9);"
 
     Private ReadOnly File As String = Path.Combine(Path.GetTempPath(), "rentebox" & Guid.NewGuid().ToString("N") & ".mdb")
     Private ReadOnly Rentebox As IRentebox
@@ -139,8 +139,9 @@ Public Class RenteboxTests
     End Sub
 
     <Fact>
-    Public Sub GetRentevastperiodesMeerdere_ListsAgreementZeroToo()
+    Public Sub GetRentevastperiodesMeerdere_ListsAgreementZeroAndWithoutBuildingTypeEveryType()
         Assert.EndsWith("<rentevastperiodes><rentevastperiode><cd_renteafspraak>0</cd_renteafspraak><cd_periode>1200</cd_periode></rentevastperiode>" &
+                        "<rentevastperiode><cd_renteafspraak>1</cd_renteafspraak><cd_periode>6000</cd_periode></rentevastperiode>" &
                         "<rentevastperiode><cd_renteafspraak>1</cd_renteafspraak><cd_periode>12000</cd_periode></rentevastperiode>" &
                         "<rentevastperiode><cd_renteafspraak>3</cd_renteafspraak><cd_periode>100</cd_periode></rentevastperiode></rentevastperiodes>",
                         Rentebox.GetRentevastperiodesMeerdere({"DL"}))
