@@ -157,6 +157,7 @@ Partial Public Class Tarieven
 
                 If an_Uren >= _MeewerkAftrek(index).An_Uren Then
                     pc_Aftrek = _MeewerkAftrek(index).Pc_Aftrek
+                    Exit Do
                 Else
                     index -= 1
 
@@ -817,6 +818,7 @@ Partial Public Class Tarieven
                     ' 0.05% + 400 = 450, raised to a minimum of 500, then x 1.21 at 21 percent VAT
                     ' = 605.
                     Bd_Taxatie = Math.Round(Math.Max((bd_VOV - _Taxatie(index).Bd_Franchise) * _Taxatie(index).Pc / 100 + _Taxatie(index).Bd_Vast, _Taxatie(index).Bd_Min) * (1 + _Pc_BtwHoog / 100))
+                    Exit Do
                 Else
                     index -= 1
                 End If

@@ -106,13 +106,18 @@ Public Class TarievenTests
     End Sub
 
     <Fact>
-    Public Sub Bd_Reiskosten_TakesTheHighestStartDistanceReachedAlsoWhenItGrantsNothing()
-        Execute("INSERT INTO Tbl_Reiskosten VALUES (2024, FALSE, 0, 0);")
-        Tarieven.ReadFromDatabase()
+    Public Sub Bd_Reiskosten_TakesTheHighestStartDistanceReachedForTheTransportFlag()
         Assert.Equal({500.0, 800.0, 400.0}, {Tarieven.Bd_Reiskosten(False, 12), Tarieven.Bd_Reiskosten(False, 40), Tarieven.Bd_Reiskosten(True, 10)})
-        Dim shortDistance = Threading.Tasks.Task.Run(Function() Tarieven.Bd_Reiskosten(False, 5))
-        Assert.True(shortDistance.Wait(10000))
-        Assert.Equal(0.0, shortDistance.Result)
+    End Sub
+
+    <Fact>
+    Public Sub BandLookups_StopAtAMatchingBandThatGrantsNothing()
+        Execute("INSERT INTO Tbl_Reiskosten VALUES (2024, FALSE, 0, 0); INSERT INTO Tbl_MeewerkAftrek VALUES (2024, 0, 0);" &
+                "UPDATE Tbl_Taxatie SET Txi_Bd_Franchise = 200000, Txi_Bd_Vast = 0, Txi_Bd_Min = 0 WHERE Txi_Bd_VanAf = 0;")
+        Tarieven.ReadFromDatabase()
+        Dim lookups = Threading.Tasks.Task.Run(Function() {Tarieven.Bd_Reiskosten(False, 5), Tarieven.Bd_MeewerkAftrek(500, 100000), Tarieven.Bd_Taxatie(150000)})
+        Assert.True(lookups.Wait(10000))
+        Assert.Equal({0.0, 0.0, 0.0}, lookups.Result)
     End Sub
 
     <Fact>
